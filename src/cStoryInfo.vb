@@ -1,0 +1,51 @@
+''' <summary>
+''' One story's name, elevation, height, master and similar-to relation, and splice data.
+''' </summary>
+Public Class cStoryInfo
+
+#Region "Public Properties"
+    Public StoryName As String
+
+    Public StoryElevation As Double
+
+    Public StoryHeight As Double
+
+    Public IsMasterStory As Boolean
+
+    Public SimilarToStory As String
+
+    Public SpliceAbove As Boolean
+
+    Public SpliceHeight As Double
+#End Region
+
+
+#Region "Constructors"
+    Public Sub New()
+        StoryName = String.Empty
+        StoryElevation = 0
+        StoryHeight = 0
+        IsMasterStory = False
+        SimilarToStory = String.Empty
+        SpliceAbove = False
+        SpliceHeight = 0
+    End Sub
+
+
+    ''' <summary>
+    ''' Arguments map one-to-one onto the fields in declaration order. The plural parameter names
+    ''' still take single values.
+    ''' </summary>
+    Public Sub New(inStoryNames As String, inStoryElevations As Double, inStoryHeights As Double, inIsMasterStory As Boolean, inSimilarToStory As String, inSpliceAbove As Boolean, inSpliceHeight As Double)
+        StoryName = inStoryNames
+        StoryElevation = inStoryElevations
+        StoryHeight = inStoryHeights
+        IsMasterStory = inIsMasterStory
+        SimilarToStory = inSimilarToStory
+        SpliceAbove = inSpliceAbove
+        SpliceHeight = inSpliceHeight
+    End Sub
+
+#End Region
+
+End Class
