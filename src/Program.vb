@@ -6,6 +6,9 @@ Module Program
     <STAThread>
     Public Sub Main()
         Application.EnableVisualStyles()
+        ' Without a handler, Mono closes a form whose Load throws, and the dialogs under it; with
+        ' one, the form opens. fAbout and fProgressControl call Windows DLLs in Load.
+        AddHandler Application.ThreadException, Sub(sender, e) xAppViewer.HandleException(e.Exception.Message, e.Exception)
         Using chooser As New fAppChooser
             If chooser.ShowDialog() <> DialogResult.OK Then Return
         End Using

@@ -683,8 +683,13 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
 
                     Dim myLoadCaseType As eLoadCaseType = 0
                     Dim myLoadPatternType As eLoadPatternType = 0
+                    Dim mySubType As Integer = 0
+                    Dim myDesignTypeOption As Integer = 0
+                    Dim myAuto As Integer = 0
                     SapModel.Results.Setup.DeselectAllCasesAndCombosForOutput()
-                    GetCaseType(myLoadCaseName, myLoadCaseType)
+                    ' The load type is the case's design type unless a load pattern of the same
+                    ' name gives its own.
+                    SapModel.LoadCases.GetTypeOAPI_1(myLoadCaseName, myLoadCaseType, mySubType, myLoadPatternType, myDesignTypeOption, myAuto)
                     SapModel.LoadPatterns.GetLoadType(myLoadCaseName, myLoadPatternType)
                     ' Only this case is selected, so every results call returns rows for it alone.
                     SapModel.Results.Setup.SetCaseSelectedForOutput(myLoadCaseName, True)

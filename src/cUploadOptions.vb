@@ -11,6 +11,11 @@ Public Class cUploadOptions
     Public Property JointDisplacement As Boolean
     Public Property JointReaction As Boolean
     Public Property FrameForces As Boolean
+    Public Property FrameLoadDistributed As Boolean
+    Public Property FrameLoadPoint As Boolean
+    Public Property FrameLoadTemp As Boolean
+    Public Property PointLoadDips As Boolean
+    Public Property PointLoadForces As Boolean
     Public Property SelectedLoadCases As List(Of String) = New List(Of String)
     Public Property AvailableLoadCases As List(Of cLoadCaseDetail) = New List(Of cLoadCaseDetail)
 End Class
