@@ -55,6 +55,19 @@ Public Class cCommon
         Return serializer.Serialize(inObj)
     End Function
 
+    ''' <summary>
+    ''' Opens the page in the user's browser. Mono on Linux cannot open a URL through
+    ''' Process.Start(url) (its shell-open gives up before trying xdg-open), so there xdg-open is run
+    ''' with the URL.
+    ''' </summary>
+    Public Shared Sub OpenInBrowser(inUrl As String)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            Process.Start("xdg-open", inUrl)
+        Else
+            Process.Start(inUrl)
+        End If
+    End Sub
+
     Public Shared Function FormatValue(inValue As Double, inDigits As Integer) As Double
         Return Math.Round(inValue, inDigits)
     End Function

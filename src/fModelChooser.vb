@@ -603,20 +603,20 @@ Public Class fModelChooser
     End Sub
 
     Private Sub tsmiAccountSettings_Click(sender As Object, e As EventArgs) Handles tsmiAccountSettings.Click
-        System.Diagnostics.Process.Start("https://cloud.vendor.example/user")
+        cCommon.OpenInBrowser("https://cloud.vendor.example/user")
     End Sub
 
     Private Sub tsmiFAQs_Click(sender As Object, e As EventArgs) Handles tsmiFAQs.Click
-        System.Diagnostics.Process.Start("https://cloud.vendor.example/faq")
+        cCommon.OpenInBrowser("https://cloud.vendor.example/faq")
     End Sub
 
     Private Sub tsmiZENLELIXOnTheWeb_Click(sender As Object, e As EventArgs) Handles tsmiZENLELIXOnTheWeb.Click
-        System.Diagnostics.Process.Start("https://www.vendor.example")
+        cCommon.OpenInBrowser("https://www.vendor.example")
     End Sub
 
 
     Private Sub tsmiFeedback_Click(sender As Object, e As EventArgs) Handles tsmiFeedback.Click
-        System.Diagnostics.Process.Start("https://cloud.vendor.example/feedback")
+        cCommon.OpenInBrowser("https://cloud.vendor.example/feedback")
     End Sub
 
     Private Sub tsmiAbout_Click(sender As Object, e As EventArgs) Handles tsmiAbout.Click

@@ -146,10 +146,10 @@ Public Class fSignInPage
     End Sub
 
     Private Sub lnkForgotPassword_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkForgotPassword.LinkClicked
-        System.Diagnostics.Process.Start("https://cloud.vendor.example/user/password")
+        cCommon.OpenInBrowser("https://cloud.vendor.example/user/password")
     End Sub
 
     Private Sub LinkLabel2_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel2.LinkClicked
-        System.Diagnostics.Process.Start("https://cloud.vendor.example/user/register")
+        cCommon.OpenInBrowser("https://cloud.vendor.example/user/register")
     End Sub
 End Class

@@ -3,11 +3,14 @@
 ''' </summary>
 <Collection("Program")>
 Public Class SignInTests
+    Private ReadOnly m_StandIns As StandIns
+
     Public Sub New(standIns As StandIns)
+        m_StandIns = standIns
         StandIns.Reset()
     End Sub
 
-    Private Shared Sub SignIn(driver As UiDriver, user As String, password As String)
+    Friend Shared Sub SignIn(driver As UiDriver, user As String, password As String)
         driver.OnForm(Of fSignInPage)(Sub(f)
                                            f.txtUserName.Text = user
                                            f.txtPassword.Text = password
@@ -15,19 +18,68 @@ Public Class SignInTests
                                        End Sub)
     End Sub
 
-    <Fact>
-    Public Sub GoodCredentialsOpenTheModelChooserAndAreSaved()
-        Dim driver As New UiDriver
+    ''' <summary>
+    ''' Runs the dashboard, closing the model chooser once it shows; True when it showed.
+    ''' </summary>
+    Private Shared Function ChooserOpens(driver As UiDriver) As Boolean
         Dim opened As Boolean = False
-        SignIn(driver, "demo", "demo123")
         driver.OnForm(Of fModelChooser)(Sub(f)
                                              opened = True
                                              f.Close()
                                          End Sub)
         driver.Run(Sub() Call New xAppViewer().ShowDashBoard())
-        Assert.True(opened)
+        Return opened
+    End Function
+
+    <Fact>
+    Public Sub GoodCredentialsOpenTheModelChooserAndSignInByThemselvesNextTime()
+        Dim driver As New UiDriver
+        SignIn(driver, "demo", "demo123")
+        Assert.True(ChooserOpens(driver))
         Assert.Equal("demo", StandIns.Settings.UserName)
         Assert.NotEqual("demo123", StandIns.Settings.Password)
         Assert.NotEmpty(StandIns.Settings.Password)
+
+        ' The next start: nobody signed in yet, the saved credentials fill the page and sign in.
+        xAppViewer.UserData = Nothing
+        Assert.True(ChooserOpens(New UiDriver))
+        Assert.Equal("1", xAppViewer.UserData.UserInfo.UserID)
+    End Sub
+
+    <Fact>
+    Public Sub AWrongPasswordShowsTheServersMessageAndStaysOnThePage()
+        Dim driver As New UiDriver
+        SignIn(driver, "demo", "wrong")
+        driver.OnForm(Of fSignInPage)(Sub(f) f.Close(), Function(f) driver.Messages.Count > 0)
+        Assert.False(ChooserOpens(driver))
+        Assert.Equal({"Invalid user name or password."}, driver.Messages)
+        Assert.Empty(StandIns.Settings.UserName)
+    End Sub
+
+    <Fact>
+    Public Sub AnEmptyFieldIsFlaggedAndNothingIsSent()
+        Dim driver As New UiDriver
+        Dim userError As String = Nothing, passwordError As String = Nothing
+        driver.OnForm(Of fSignInPage)(Sub(f)
+                                           f.btnSignIn.PerformClick()
+                                           userError = f.ErrorProvider1.GetError(f.txtUserName)
+                                           f.txtUserName.Text = "demo"
+                                           f.btnSignIn.PerformClick()
+                                           passwordError = f.ErrorProvider1.GetError(f.txtPassword)
+                                           f.Close()
+                                       End Sub)
+        Assert.False(ChooserOpens(driver))
+        Assert.Equal("Please enter your user name.", userError)
+        Assert.Equal("Please enter your password.", passwordError)
+        Assert.Null(xAppViewer.UserData)
+    End Sub
+
+    <Fact>
+    Public Sub WithoutTheCloudServerTheUserIsToldOfLimitedConnectivity()
+        Dim driver As New UiDriver
+        Dim opened As Boolean = True
+        m_StandIns.WithoutServer(Sub() opened = ChooserOpens(driver))
+        Assert.False(opened)
+        Assert.Equal({"Limited or no connectivity. Please check the internet connection."}, driver.Messages)
     End Sub
 End Class

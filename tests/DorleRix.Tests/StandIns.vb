@@ -28,7 +28,7 @@ Public Class StandIns
 
     Private Sub StartServer(users As String)
         m_Server = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" {2}", Path.Combine(Root, "stubs", "ZenleLixCloud", "bin", "Debug", "net48", "ZenleLixCloud.exe"), users, Settings.ZenleLixCloudURL)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        m_Server.StandardOutput.ReadLine()
+        If m_Server.StandardOutput.ReadLine() Is Nothing Then Throw New InvalidOperationException("The cloud server stand-in did not start.")
     End Sub
 
     ''' <summary>

@@ -13,24 +13,48 @@ Friend Class UiDriver
     Public ReadOnly Errors As New List(Of Exception)
 
     ''' <summary>
-    ''' Once a shown form of type T is visible, act runs on it once.
+    ''' Once a shown form of type T is visible, and ready says so where given, act runs on it once.
     ''' </summary>
-    Public Sub OnForm(Of T As Form)(act As Action(Of T))
+    Public Sub OnForm(Of T As Form)(act As Action(Of T), Optional ready As Func(Of T, Boolean) = Nothing)
         Dim done As Boolean = False
         m_Rules.Add(Function(f)
                         If done OrElse Not TypeOf f Is T Then Return False
+                        If ready IsNot Nothing AndAlso Not ready(DirectCast(f, T)) Then Return False
                         done = True
-                        act(DirectCast(f, T))
+                        ' Posted, so that a dialog act opens does not hold up the next ticks.
+                        f.BeginInvoke(New Action(Sub()
+                                                     Try
+                                                         act(DirectCast(f, T))
+                                                     Catch ex As Exception
+                                                         Errors.Add(ex)
+                                                     End Try
+                                                 End Sub))
                         Return True
                     End Function)
     End Sub
 
     ''' <summary>
-    ''' A message box whose text contains textPart is answered with the button named answer.
+    ''' As OnForm(Of T), for a form whose type is named typeName, such as Mono's file dialog
+    ''' ("DialogForm"), whose type is not public.
     ''' </summary>
-    Public Sub Answer(textPart As String, answer As String)
+    Public Sub OnForm(typeName As String, act As Action(Of Form))
+        Dim done As Boolean = False
         m_Rules.Add(Function(f)
-                        If Not IsMessageBox(f) OrElse Not MessageText(f).Contains(textPart) Then Return False
+                        If done OrElse f.GetType().Name <> typeName Then Return False
+                        done = True
+                        act(f)
+                        Return True
+                    End Function)
+    End Sub
+
+    ''' <summary>
+    ''' A message box whose text contains textPart is answered with the button named answer, at
+    ''' most times times.
+    ''' </summary>
+    Public Sub Answer(textPart As String, answer As String, Optional times As Integer = Integer.MaxValue)
+        m_Rules.Add(Function(f)
+                        If times = 0 OrElse Not IsMessageBox(f) OrElse Not MessageText(f).Contains(textPart) Then Return False
+                        times -= 1
                         Click(f, answer)
                         Return True
                     End Function)
@@ -59,6 +83,7 @@ Friend Class UiDriver
     End Sub
 
     Private Sub Tick()
+        If Environment.GetEnvironmentVariable("DRIVER_DEBUG") IsNot Nothing Then Console.WriteLine("tick " & Threading.Thread.CurrentThread.ManagedThreadId & ": " & String.Join(",", Application.OpenForms.Cast(Of Form).Select(Function(x) x.GetType().Name & ":" & x.Visible)))
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If Not f.Visible OrElse f.IsDisposed Then Continue For
             If IsMessageBox(f) AndAlso m_Seen.Add(f) Then Messages.Add(MessageText(f))
@@ -75,38 +100,63 @@ Friend Class UiDriver
     End Sub
 
     ''' <summary>
-    ''' Runs body on a new UI thread and waits for it. An exception in body, or an unhandled one
-    ''' on the UI thread, fails the test.
+    ''' All tests share one UI thread: Mono's WinForms posts every BackgroundWorker and async
+    ''' completion to the first thread that made a control.
     ''' </summary>
-    Public Sub Run(body As Action, Optional timeoutSeconds As Integer = 120)
-        Dim failure As Exception = Nothing
+    Private Shared ReadOnly s_Work As New System.Collections.Concurrent.BlockingCollection(Of Action)
+    Private Shared ReadOnly s_UiThread As Thread = StartUiThread()
+
+    Private Shared Function StartUiThread() As Thread
         Dim ui As New Thread(Sub()
-                                 AddHandler Application.ThreadException, Sub(s, e) Errors.Add(e.Exception)
-                                 Dim timer As New System.Windows.Forms.Timer With {.Interval = 100}
-                                 AddHandler timer.Tick, Sub()
-                                                            Try
-                                                                Tick()
-                                                            Catch ex As Exception
-                                                                Errors.Add(ex)
-                                                            End Try
-                                                        End Sub
-                                 timer.Start()
-                                 Try
-                                     body()
-                                 Catch ex As Exception
-                                     failure = ex
-                                 Finally
-                                     timer.Stop()
-                                     For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                         f.Close()
-                                     Next
-                                 End Try
+                                 For Each work In s_Work.GetConsumingEnumerable()
+                                     work()
+                                 Next
                              End Sub)
+        ui.IsBackground = True
         ui.SetApartmentState(ApartmentState.STA)
         ui.Start()
-        If Not ui.Join(TimeSpan.FromSeconds(timeoutSeconds)) Then
-            Throw New TimeoutException("The UI did not finish; messages: " & String.Join(" | ", Messages))
+        Return ui
+    End Function
+
+    ''' <summary>
+    ''' Runs body on the UI thread and waits for it. An exception in body fails the test; so does a
+    ''' UI that does not finish, whose forms are then closed.
+    ''' </summary>
+    Public Sub Run(body As Action, Optional timeoutSeconds As Integer = 60)
+        Dim failure As Exception = Nothing
+        Dim finished As New ManualResetEventSlim(False)
+        s_Work.Add(Sub()
+                       Dim handler As New ThreadExceptionEventHandler(Sub(s, e) Errors.Add(e.Exception))
+                       AddHandler Application.ThreadException, handler
+                       Dim timer As New System.Windows.Forms.Timer With {.Interval = 100}
+                       AddHandler timer.Tick, Sub()
+                                                  Try
+                                                      Tick()
+                                                  Catch ex As Exception
+                                                      Errors.Add(ex)
+                                                  End Try
+                                              End Sub
+                       timer.Start()
+                       Try
+                           body()
+                       Catch ex As Exception
+                           failure = ex
+                       Finally
+                           timer.Dispose()
+                           RemoveHandler Application.ThreadException, handler
+                           For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                               f.Close()
+                           Next
+                           finished.Set()
+                       End Try
+                   End Sub)
+        If Not finished.Wait(TimeSpan.FromSeconds(timeoutSeconds)) Then
+            For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                f.BeginInvoke(New Action(AddressOf f.Close))
+            Next
+            finished.Wait(TimeSpan.FromSeconds(10))
+            Throw New TimeoutException("The UI did not finish; messages: " & String.Join(" | ", Messages) & "; errors: " & String.Join(" | ", Errors))
         End If
-        If failure IsNot Nothing Then Throw New Exception("UI thread failed", failure)
+        If failure IsNot Nothing Then Throw failure
     End Sub
 End Class
