@@ -27,7 +27,7 @@ Public Class ModelChooserTests
     ''' <summary>
     ''' Ready once count models are listed and, in grid view, all their tiles are made.
     ''' </summary>
-    Private Shared Function Listed(count As Integer) As Func(Of fModelChooser, Boolean)
+    Friend Shared Function Listed(count As Integer) As Func(Of fModelChooser, Boolean)
         Return Function(f) xAppViewer.UploadedModels.Count = count AndAlso (xAppViewer.SelectedView = eViewType.List OrElse Tiles(f).Count = count)
     End Function
 
@@ -55,25 +55,34 @@ Public Class ModelChooserTests
                                              captions = Tiles(f).Select(Function(t) t.Text).ToArray()
                                              previewSizes = Tiles(f).Select(Function(t) t.BackgroundImage.Size).ToArray()
                                              f.Close()
-                                         End Sub, Function(f) Listed(2)(f) AndAlso Tiles(f).Count = 2 AndAlso Tiles(f)(1).BackgroundImage.Width = 4)
+                                         End Sub, Function(f) Listed(2)(f) AndAlso Tiles(f).Count = 2 AndAlso Tiles(f)(1).BackgroundImage.Width = 4, whenIdle:=True)
         RunDashboard(driver)
         Assert.Equal({"Bridge", "Tower"}, captions)
         Assert.NotEqual(New Size(4, 4), previewSizes(0))
         Assert.Equal(New Size(4, 4), previewSizes(1))
     End Sub
 
+    ''' <summary>
+    ''' The chooser's Load calls Application.Exit. Depending on when Mono closes the form, its
+    ''' ShowDialog returns or throws ObjectDisposedException; either way the program ends there.
+    ''' </summary>
+    Private Shared Sub RunUntilExit(driver As UiDriver, user As String)
+        Try
+            RunDashboard(driver, user, "pw")
+        Catch ex As ObjectDisposedException
+        End Try
+    End Sub
+
     <Fact>
     Public Sub AnAccountWithoutAWorkingDropboxIsToldSoAndSignedOut()
-        ' Application.Exit in the chooser's Load disposes it, and its ShowDialog then throws: the
-        ' program ends there.
         Dim stale As New UiDriver
-        Assert.Throws(Of ObjectDisposedException)(Sub() RunDashboard(stale, "stale", "pw"))
+        RunUntilExit(stale, "stale")
         Assert.Equal({"Invalid Dropbox credentials. Visit ZenleLix Cloud (https://cloud.vendor.example/) and reconfigure your Dropbox account to continue. Application will exit now."}, stale.Messages)
         Assert.Empty(StandIns.Settings.UserName)
 
         xAppViewer.UserData = Nothing
         Dim noDropbox As New UiDriver
-        Assert.Throws(Of ObjectDisposedException)(Sub() RunDashboard(noDropbox, "nodbx", "pw"))
+        RunUntilExit(noDropbox, "nodbx")
         Assert.Equal({"Dropbox is not configured with your ZENLELIX Cloud account. Visit ZenleLix Cloud (https://cloud.vendor.example/) and configure your account to continue."}, noDropbox.Messages)
         Assert.Empty(StandIns.Settings.UserName)
     End Sub
@@ -89,7 +98,7 @@ Public Class ModelChooserTests
                                              f.tsbChangeView.PerformClick()
                                              gridTiles = Tiles(f).Count
                                              f.Close()
-                                         End Sub, Listed(2))
+                                         End Sub, Listed(2), whenIdle:=True)
         RunDashboard(driver)
         Assert.Equal(2, listRows)
         Assert.Equal(2, gridTiles)
@@ -102,8 +111,8 @@ Public Class ModelChooserTests
         driver.OnForm(Of fModelChooser)(Sub(f)
                                              Directory.CreateDirectory(Path.Combine(Account, "Annex"))
                                              f.tsbRefresh.PerformClick()
-                                         End Sub, Listed(2))
-        driver.OnForm(Of fModelChooser)(Sub(f) f.Close(), Listed(3))
+                                         End Sub, Listed(2), whenIdle:=True)
+        driver.OnForm(Of fModelChooser)(Sub(f) f.Close(), Listed(3), whenIdle:=True)
         RunDashboard(driver)
         Assert.Equal({"Annex", "Bridge", "Tower"}, ModelNames())
     End Sub
@@ -116,8 +125,8 @@ Public Class ModelChooserTests
                                              Dim tower = Tiles(f).Single(Function(t) t.Text = "Tower")
                                              GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tower.miCaption, {EventArgs.Empty})
                                              f.tsbDelete.PerformClick()
-                                         End Sub, Listed(2))
-        driver.OnForm(Of fModelChooser)(Sub(f) f.Close(), Listed(1))
+                                         End Sub, Listed(2), whenIdle:=True)
+        driver.OnForm(Of fModelChooser)(Sub(f) f.Close(), Listed(1), whenIdle:=True)
         RunDashboard(driver)
         Assert.Equal({"Bridge"}, ModelNames())
         Assert.False(Directory.Exists(Path.Combine(Account, "Tower")))
@@ -128,12 +137,12 @@ Public Class ModelChooserTests
     Public Sub AboutShowsTheProgramsNameAndVersion()
         Dim driver As New UiDriver
         Dim title As String = Nothing
-        driver.OnForm(Of fModelChooser)(Sub(f) f.tsmiAbout.PerformClick(), Listed(2))
+        driver.OnForm(Of fModelChooser)(Sub(f) f.tsmiAbout.PerformClick(), Listed(2), whenIdle:=True)
         driver.OnForm(Of fAbout)(Sub(f)
                                       title = f.Label3.Text
                                       f.Close()
                                   End Sub)
-        driver.OnForm(Of fModelChooser)(Sub(f) f.Close(), Function(f) title IsNot Nothing)
+        driver.OnForm(Of fModelChooser)(Sub(f) f.Close(), Function(f) title IsNot Nothing, whenIdle:=True)
         RunDashboard(driver)
         Assert.StartsWith("ValneFen v", title)
     End Sub
@@ -155,8 +164,8 @@ Public Class ModelChooserTests
                                                  f.tsmiFAQs.PerformClick()
                                                  f.tsmiZENLELIXOnTheWeb.PerformClick()
                                                  f.tsmiFeedback.PerformClick()
-                                             End Sub, Listed(2))
-            driver.OnForm(Of fModelChooser)(Sub(f) f.Close(), Function(f) File.Exists(opened) AndAlso File.ReadAllLines(opened).Length = 4)
+                                             End Sub, Listed(2), whenIdle:=True)
+            driver.OnForm(Of fModelChooser)(Sub(f) f.Close(), Function(f) File.Exists(opened) AndAlso File.ReadAllLines(opened).Length = 4, whenIdle:=True)
             RunDashboard(driver)
         Finally
             Environment.SetEnvironmentVariable("PATH", oldPath)
@@ -169,13 +178,13 @@ Public Class ModelChooserTests
     <Fact>
     Public Sub LogoutClearsTheSavedCredentialsAndExitKeepsThem()
         Dim exitDriver As New UiDriver
-        exitDriver.OnForm(Of fModelChooser)(Sub(f) f.tsbExit.PerformClick(), Listed(2))
+        exitDriver.OnForm(Of fModelChooser)(Sub(f) f.tsbExit.PerformClick(), Listed(2), whenIdle:=True)
         RunDashboard(exitDriver)
         Assert.Equal("demo", StandIns.Settings.UserName)
 
         xAppViewer.UserData = Nothing
         Dim logoutDriver As New UiDriver
-        logoutDriver.OnForm(Of fModelChooser)(Sub(f) f.tsmiLogout.PerformClick(), Listed(2))
+        logoutDriver.OnForm(Of fModelChooser)(Sub(f) f.tsmiLogout.PerformClick(), Listed(2), whenIdle:=True)
         logoutDriver.Run(Sub() Call New xAppViewer().ShowDashBoard())
         Assert.Empty(StandIns.Settings.UserName)
         Assert.Empty(StandIns.Settings.Password)

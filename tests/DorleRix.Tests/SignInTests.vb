@@ -19,14 +19,15 @@ Public Class SignInTests
     End Sub
 
     ''' <summary>
-    ''' Runs the dashboard, closing the model chooser once it shows; True when it showed.
+    ''' Runs the dashboard, closing the model chooser once it lists the models; True when it showed.
     ''' </summary>
     Private Shared Function ChooserOpens(driver As UiDriver) As Boolean
         Dim opened As Boolean = False
+        ' Closed once the listing is in, so that no answer arrives for a closed form.
         driver.OnForm(Of fModelChooser)(Sub(f)
                                              opened = True
                                              f.Close()
-                                         End Sub)
+                                         End Sub, ModelChooserTests.Listed(2), whenIdle:=True)
         driver.Run(Sub() Call New xAppViewer().ShowDashBoard())
         Return opened
     End Function

@@ -46,7 +46,7 @@ Public Class StandIns
     End Sub
 
     Private Shared Function FindRoot() As String
-        Dim dir = AppDomain.CurrentDomain.BaseDirectory
+        Dim dir = Path.GetDirectoryName(GetType(StandIns).Assembly.Location)
         Do Until File.Exists(Path.Combine(dir, "DorleRix.slnx"))
             dir = Path.GetDirectoryName(dir.TrimEnd(Path.DirectorySeparatorChar))
         Loop

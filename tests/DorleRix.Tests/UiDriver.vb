@@ -9,20 +9,28 @@ Imports System.Threading
 Friend Class UiDriver
     Private ReadOnly m_Rules As New List(Of Func(Of Form, Boolean))
     Private ReadOnly m_Seen As New HashSet(Of Form)
+    Private ReadOnly m_Shown As New HashSet(Of Form)
     Public ReadOnly Messages As New List(Of String)
     Public ReadOnly Errors As New List(Of Exception)
 
     ''' <summary>
-    ''' Once a shown form of type T is visible, and ready says so where given, act runs on it once.
+    ''' Once a shown form of type T is visible, and ready says so where given, act runs on it once;
+    ''' whenIdle keeps it out of the program's Application.DoEvents calls, so that the program's handler
+    ''' that pumps them has finished before act closes the form.
     ''' </summary>
-    Public Sub OnForm(Of T As Form)(act As Action(Of T), Optional ready As Func(Of T, Boolean) = Nothing)
+    Public Sub OnForm(Of T As Form)(act As Action(Of T), Optional ready As Func(Of T, Boolean) = Nothing, Optional whenIdle As Boolean = False)
         Dim done As Boolean = False
         m_Rules.Add(Function(f)
                         If done OrElse Not TypeOf f Is T Then Return False
+                        If whenIdle AndAlso InDoEvents() Then Return False
                         If ready IsNot Nothing AndAlso Not ready(DirectCast(f, T)) Then Return False
                         done = True
                         ' Posted, so that a dialog act opens does not hold up the next ticks.
                         f.BeginInvoke(New Action(Sub()
+                                                     If whenIdle AndAlso InDoEvents() Then
+                                                         done = False
+                                                         Return
+                                                     End If
                                                      Try
                                                          act(DirectCast(f, T))
                                                      Catch ex As Exception
@@ -33,28 +41,16 @@ Friend Class UiDriver
                     End Function)
     End Sub
 
-    ''' <summary>
-    ''' As OnForm(Of T), for a form whose type is named typeName, such as Mono's file dialog
-    ''' ("DialogForm"), whose type is not public.
-    ''' </summary>
-    Public Sub OnForm(typeName As String, act As Action(Of Form))
-        Dim done As Boolean = False
-        m_Rules.Add(Function(f)
-                        If done OrElse f.GetType().Name <> typeName Then Return False
-                        done = True
-                        act(f)
-                        Return True
-                    End Function)
-    End Sub
+    Private Shared Function InDoEvents() As Boolean
+        Return New Diagnostics.StackTrace().GetFrames().Any(Function(frame) frame.GetMethod().Name = "DoEvents")
+    End Function
 
     ''' <summary>
-    ''' A message box whose text contains textPart is answered with the button named answer, at
-    ''' most times times.
+    ''' A message box whose text contains textPart is answered with the button named answer.
     ''' </summary>
-    Public Sub Answer(textPart As String, answer As String, Optional times As Integer = Integer.MaxValue)
+    Public Sub Answer(textPart As String, answer As String)
         m_Rules.Add(Function(f)
-                        If times = 0 OrElse Not IsMessageBox(f) OrElse Not MessageText(f).Contains(textPart) Then Return False
-                        times -= 1
+                        If Not IsMessageBox(f) OrElse Not MessageText(f).Contains(textPart) Then Return False
                         Click(f, answer)
                         Return True
                     End Function)
@@ -85,6 +81,7 @@ Friend Class UiDriver
     Private Sub Tick()
         If Environment.GetEnvironmentVariable("DRIVER_DEBUG") IsNot Nothing Then Console.WriteLine("tick " & Threading.Thread.CurrentThread.ManagedThreadId & ": " & String.Join(",", Application.OpenForms.Cast(Of Form).Select(Function(x) x.GetType().Name & ":" & x.Visible)))
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            m_Shown.Add(f)
             If Not f.Visible OrElse f.IsDisposed Then Continue For
             If IsMessageBox(f) AndAlso m_Seen.Add(f) Then Messages.Add(MessageText(f))
             Dim handled As Boolean = False
@@ -147,6 +144,14 @@ Friend Class UiDriver
                            For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                                f.Close()
                            Next
+                           ' Takes the quit message that an Application.Exit in body may have left.
+                           Application.DoEvents()
+                           ' Forms left to the finalizer break Mono's shutdown, so they go now.
+                           For Each f In m_Shown
+                               f.Dispose()
+                           Next
+                           GC.Collect()
+                           GC.WaitForPendingFinalizers()
                            finished.Set()
                        End Try
                    End Sub)

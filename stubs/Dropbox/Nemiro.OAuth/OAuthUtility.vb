@@ -56,6 +56,14 @@ Namespace Global.Nemiro.OAuth
     Public Class OAuthUtility
 
         ''' <summary>
+        ''' A request to Dropbox takes a network round trip before its answer comes back. The program
+        ''' relies on that: fModelChooser's Load starts the listing and finishes before the answer is
+        ''' marshalled to it, and under Mono a form in its Load cannot yet tell that a call comes
+        ''' from another thread.
+        ''' </summary>
+        Private Const RoundTripMilliseconds As Integer = 100
+
+        ''' <summary>
         ''' Posts a request on a worker thread and hands the answer, error statuses included, to the
         ''' callback on that thread. The host of endpoint is ignored; its path names the Dropbox route.
         ''' headers may carry Dropbox-API-Arg; contentType and accessToken (always Nothing here) are
@@ -64,6 +72,7 @@ Namespace Global.Nemiro.OAuth
         Public Shared Sub PostAsync(ByVal endpoint As String, ByVal parameters As HttpParameterCollection, ByVal authorization As HttpAuthorization, ByVal headers As NameValueCollection, ByVal contentType As String, ByVal accessToken As Object, ByVal callback As ExecuteRequestAsyncCallback)
             ThreadPool.QueueUserWorkItem(
                 Sub(state)
+                    Thread.Sleep(RoundTripMilliseconds)
                     Dim aBody As Byte() = If(parameters Is Nothing, New Byte() {}, parameters.ToBytes())
                     Dim strApiArg As String = If(headers Is Nothing, Nothing, headers("Dropbox-API-Arg"))
                     Dim strToken As String = Nothing
