@@ -18,6 +18,9 @@ Public Class StandIns
     Public Sub New()
         If Directory.Exists(Work) Then Directory.Delete(Work, True)
         Directory.CreateDirectory(DropboxRoot)
+        ' Mono's file dialog opens in the folder it last showed, often the desktop, and stops with a
+        ' message where that folder is missing.
+        Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
         Environment.SetEnvironmentVariable("DROPBOX_STANDIN_ROOT", DropboxRoot)
         Dim users = Path.Combine(Work, "users.txt")
         File.WriteAllText(users, "demo" & vbTab & "demo123" & vbTab & "1" & vbTab & "Demo User" & vbTab & "demo-token" & vbLf &
