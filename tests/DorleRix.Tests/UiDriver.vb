@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports System.Threading
 
 ''' <summary>
-''' Runs the program's code on a UI thread of its own under Xvfb and plays the user: every 100 ms
+''' Runs the program's code on the tests' one UI thread under Xvfb and plays the user: every 100 ms
 ''' it looks at the open forms and applies the first rule that fits. Message boxes without a rule
 ''' are answered with their first button. Every message box text is kept in Messages.
 ''' </summary>
