@@ -58,10 +58,11 @@ Public Class cCommon
     ''' <summary>
     ''' Opens the page in the user's browser. Mono on Linux cannot open a URL through
     ''' Process.Start(url) (its shell-open gives up before trying xdg-open), so there xdg-open is run
-    ''' with the URL.
+    ''' with the URL; an address without a scheme gets http://, as Windows' shell gives it.
     ''' </summary>
     Public Shared Sub OpenInBrowser(inUrl As String)
         If Environment.OSVersion.Platform = PlatformID.Unix Then
+            If Not inUrl.Contains("://") Then inUrl = "http://" & inUrl
             Process.Start("xdg-open", inUrl)
         Else
             Process.Start(inUrl)

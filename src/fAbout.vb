@@ -104,7 +104,7 @@ Public Class fAbout
                                        ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) _
                                        Handles lblWebLink.LinkClicked
         ' The link text doubles as the target, so changing the text changes the page that opens.
-        System.Diagnostics.Process.Start(lblWebLink.Text)
+        cCommon.OpenInBrowser(lblWebLink.Text)
     End Sub
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, _

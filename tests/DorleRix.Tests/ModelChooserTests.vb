@@ -148,7 +148,7 @@ Public Class ModelChooserTests
     End Sub
 
     <Fact>
-    Public Sub HelpAndAccountLinksOpenTheVendorsPagesInTheBrowser()
+    Public Sub HelpAboutAndAccountLinksOpenTheVendorsPagesInTheBrowser()
         ' A stand-in xdg-open on PATH notes what the browser was asked to open.
         Dim bin = Path.Combine(StandIns.Work, "bin")
         Dim opened = Path.Combine(StandIns.Work, "opened.txt")
@@ -164,14 +164,19 @@ Public Class ModelChooserTests
                                                  f.tsmiFAQs.PerformClick()
                                                  f.tsmiZENLELIXOnTheWeb.PerformClick()
                                                  f.tsmiFeedback.PerformClick()
+                                                 f.tsmiAbout.PerformClick()
                                              End Sub, Listed(2), whenIdle:=True)
-            driver.OnForm(Of fModelChooser)(Sub(f) f.Close(), Function(f) File.Exists(opened) AndAlso File.ReadAllLines(opened).Length = 4, whenIdle:=True)
+            driver.OnForm(Of fAbout)(Sub(f)
+                                          GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f.lblWebLink, {New LinkLabelLinkClickedEventArgs(f.lblWebLink.Links(0))})
+                                          f.Close()
+                                      End Sub)
+            driver.OnForm(Of fModelChooser)(Sub(f) f.Close(), Function(f) File.Exists(opened) AndAlso File.ReadAllLines(opened).Length = 5, whenIdle:=True)
             RunDashboard(driver)
         Finally
             Environment.SetEnvironmentVariable("PATH", oldPath)
         End Try
         ' Each click starts its own process, so the order they write in may differ.
-        Assert.Equal({"https://cloud.vendor.example/faq", "https://cloud.vendor.example/feedback", "https://cloud.vendor.example/user", "https://www.vendor.example"},
+        Assert.Equal({"http://www.vendor-site.example", "https://cloud.vendor.example/faq", "https://cloud.vendor.example/feedback", "https://cloud.vendor.example/user", "https://www.vendor.example"},
                      File.ReadAllLines(opened).OrderBy(Function(l) l, StringComparer.Ordinal))
     End Sub
 
