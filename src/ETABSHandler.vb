@@ -143,7 +143,7 @@ Public Class ETABSHandler
                         Try
                             GetAnalysisResults(inThreadParam)
                             xAppViewer.ProgressBar.Remove(eGeometry.RESULTS, eMessageType.OK)
-                        Catch ex As Exception
+                        Catch ex As Exception When Not TypeOf ex Is cCancelProcessException
                             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
                             ' A results failure is downgraded to a warning, so the geometry that
                             ' was already saved still counts as a successful upload.
@@ -183,7 +183,7 @@ Public Class ETABSHandler
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
             tMsg.AddMessage($"Error occurred while processing the model. Please try again later.", eMessageType.CricalError)
-            xAppViewer.ProgressBar.Close()
+            xAppViewer.ProgressBar?.Close()
             Throw ex
         Finally
             If Not xAppViewer.ProgressBar Is Nothing Then
@@ -450,7 +450,7 @@ Public Class ETABSHandler
             xAppViewer.Logger.WriteLog($"{"Total stories"}={NumberStories}", eLogType.Info, True, False)
             myModelStats.NoOfStories = NumberStories
 
-            For i As Integer = 0 To NumberStories
+            For i As Integer = 0 To NumberStories - 1
                 myModal.Stories.Add(New cStoryInfo With {.StoryName = StoryNames(i), .StoryElevation = Elevations(i), .StoryHeight = Heights(i), .IsMasterStory = IsMasterStory(i), .SimilarToStory = SimilarToStory(i), .SpliceAbove = SpliceAbove(i), .SpliceHeight = SpliceHeight(i)})
             Next
         Else
@@ -660,7 +660,6 @@ Public Class ETABSHandler
         myModal.PropAreas = New List(Of cPropArea)
         ' The properties list is rebuilt from scratch on every run.
         If SapModel.PropArea.GetNameList(NumberNames, stringName) = 0 Then
-            myModelStats.NoOfAreaObjects = NumberNames
             Dim myDeckType As eDeckType
             Dim myShellType As eShellType
             Dim myInclude As String = String.Empty
@@ -708,6 +707,7 @@ Public Class ETABSHandler
             Else
                 SapModel.AreaObj.GetNameList(NumberNames, stringName)
             End If
+            myModelStats.NoOfAreaObjects = NumberNames
             xAppViewer.Logger.WriteLog($"{"Total Shells"}={NumberNames}", eLogType.Info, True, False)
 
             xAppViewer.Logger.WriteLog("Extracting shells...", eLogType.Info, True, True)
@@ -940,7 +940,7 @@ Public Class ETABSHandler
 
             StoryName = myModal.Stories(Storycount).StoryName
             If SapModel.FrameObj.GetNameListOnStory(StoryName, NumberItems, FrameName) = 0 Then
-                For Index = 0 To NumberItems - 2
+                For Index = 0 To NumberItems - 1
                     If Not FrameStories.ContainsKey(FrameName(Index)) Then
                         FrameStories.Add(FrameName(Index), myModal.Stories(Storycount).StoryName)
                     Else
@@ -1359,7 +1359,7 @@ Public Class ETABSHandler
             inSapModel.Results.FrameForce(myModal.Frames(frameIndex).N, oItem, NumberResults, Obj, ObjSta, Elm, ElmSta, oLoadCase, oStepType, oStepNum, oP, oV2, oV3, oT, oM2, oM3)
 
             For i As Integer = 0 To NumberResults - 1
-                Dim mFrame As String = Elm(i)
+                Dim mFrame As String = Obj(i)
                 Dim mStep As Double = oStepNum(i)
                 Dim mStepType As String = oStepType(i)
                 ' mStation as distance from the I-end of the object
@@ -1444,22 +1444,22 @@ Public Class ETABSHandler
         ' Each file is closed and compressed in its own task. The compression extension here is
         ' "", unlike the ".txt" used for displacements.
         Parallel.Invoke(Sub()
-                            My.Computer.FileSystem.WriteAllText(mAxialForcePath, "]", True)
+                            cResultsIO.CloseJsonArray(mAxialForcePath, mAxialForce)
                             cResultsIO.CompressFile(mAxialForcePath, True, "")
                         End Sub, Sub()
-                                     My.Computer.FileSystem.WriteAllText(mTorsionPath, "]", True)
+                                     cResultsIO.CloseJsonArray(mTorsionPath, mTorsion)
                                      cResultsIO.CompressFile(mTorsionPath, True, "")
                                  End Sub, Sub()
-                                              My.Computer.FileSystem.WriteAllText(mShear2Path, "]", True)
+                                              cResultsIO.CloseJsonArray(mShear2Path, mShear2)
                                               cResultsIO.CompressFile(mShear2Path, True, "")
                                           End Sub, Sub()
-                                                       My.Computer.FileSystem.WriteAllText(mShear3Path, "]", True)
+                                                       cResultsIO.CloseJsonArray(mShear3Path, mShear3)
                                                        cResultsIO.CompressFile(mShear3Path, True, "")
                                                    End Sub, Sub()
-                                                                My.Computer.FileSystem.WriteAllText(mMoment2Path, "]", True)
+                                                                cResultsIO.CloseJsonArray(mMoment2Path, mMoment2)
                                                                 cResultsIO.CompressFile(mMoment2Path, True, "")
                                                             End Sub, Sub()
-                                                                         My.Computer.FileSystem.WriteAllText(mMoment3Path, "]", True)
+                                                                         cResultsIO.CloseJsonArray(mMoment3Path, mMoment3)
                                                                          cResultsIO.CompressFile(mMoment3Path, True, "")
                                                                      End Sub)
 
@@ -1718,7 +1718,7 @@ Public Class ETABSHandler
 
                                 Try
                                     SaveFrameForces(InParam, mcurrentLoad, SapModel, mLoadPattern)
-                                Catch ex As Exception
+                                Catch ex As Exception When Not TypeOf ex Is cCancelProcessException
                                     xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
                                     ' A failure for one result type of one case is only a warning.
                                     ' The remaining types and cases are still extracted.
@@ -1737,7 +1737,7 @@ Public Class ETABSHandler
                                     Else
                                         SaveJointDisplacement(InParam, mcurrentLoad, SapModel, mLoadPattern)
                                     End If
-                                Catch ex As Exception
+                                Catch ex As Exception When Not TypeOf ex Is cCancelProcessException
                                     xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
                                     tMsg.AddMessage($"Failed to extract joint displacements for load case {mcurrentLoad}.", eMessageType.Warning)
 

@@ -160,7 +160,7 @@ Public Class ETABSHandlerV16
                         Try
                             GetAnalysisResults(inThreadParam)
                             xAppViewer.ProgressBar.Remove(eGeometry.RESULTS, eMessageType.OK)
-                        Catch ex As Exception
+                        Catch ex As Exception When Not TypeOf ex Is cCancelProcessException
                             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
                             ' A results failure is downgraded to a warning, so the geometry
                             ' already saved is still uploaded.
@@ -194,7 +194,7 @@ Public Class ETABSHandlerV16
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
             tMsg.AddMessage("Error occurred while processing the model. Please try again later.", eMessageType.CricalError)
-            xAppViewer.ProgressBar.Close()
+            xAppViewer.ProgressBar?.Close()
             Throw ex
         Finally
             ' The progress form is closed here for every exit path, including the early returns
@@ -454,7 +454,7 @@ Public Class ETABSHandlerV16
             ' NoOfStories is the count reported by ETABS, as returned by GetStories.
             myModelStats.NoOfStories = mNoOfStories
 
-            For mCtr As Integer = 0 To mNoOfStories
+            For mCtr As Integer = 0 To mNoOfStories - 1
                 Dim mStory As New cStoryInfo With {.StoryName = mStoryNames(mCtr), .StoryElevation = mStoryElevation(mCtr), .StoryHeight = mStoryHeight(mCtr), .IsMasterStory = mIsMasterStory(mCtr), .SimilarToStory = mSimilarStoryName(mCtr), .SpliceAbove = mSpliceAbove(mCtr), .SpliceHeight = mSpliceHeight(mCtr)}
                 myModal.Stories.Add(mStory)
             Next
@@ -667,10 +667,6 @@ Public Class ETABSHandlerV16
 
         ' A failure here skips both properties and shells, with only a warning.
         If SapModel.PropArea.GetNameList(mNoOfAreaObjects, mAreaNames, mMyType) = 0 Then
-            ' This statistic is the number of area properties, not the number of shells counted
-            ' below.
-            myModelStats.NoOfAreaObjects = mNoOfAreaObjects
-
             For mCtr As Integer = 0 To mNoOfAreaObjects - 1
                 Dim mProp As New cPropArea
                 mProp.N = mAreaNames(mCtr)
@@ -706,6 +702,7 @@ Public Class ETABSHandlerV16
             Else
                 SapModel.AreaObj.GetNameList(mNoOfAreaObjects, mAreaNames)
             End If
+            myModelStats.NoOfAreaObjects = mNoOfAreaObjects
 
             xAppViewer.Logger.WriteLog(String.Format("{0}={1}", "Total Shells", mNoOfAreaObjects.ToString), eLogType.Info, True, False)
             xAppViewer.Logger.WriteLog("Extracting shells...", eLogType.Info, True, True)
@@ -921,7 +918,7 @@ Public Class ETABSHandlerV16
             Dim mArrFrames(0) As String
 
             If (SapModel.FrameObj.GetNameListOnStory(myModal.Stories(mStoryCount).StoryName, FrameCount, mArrFrames) = 0) Then
-                For mIndex As Integer = 0 To FrameCount - 2
+                For mIndex As Integer = 0 To FrameCount - 1
                     ' A frame listed under more than one story keeps its first story. Later
                     ' stories are only logged.
                     If Not FrameStories.ContainsKey(mArrFrames(mIndex)) Then
@@ -1266,7 +1263,7 @@ Public Class ETABSHandlerV16
             ' that frame. The arrays are overwritten for each frame.
             inSapModel.Results.FrameForce(myModal.Frames(fCount).N, mItemType, NumberResults, Obj, ObjSta, Elm, ElmSta, LoadCase, StepType, StepNum, P, V2, V3, T, M2, M3)
             For fResultCount As Integer = 0 To NumberResults - 1
-                Dim mLoadCaseName As String = Elm(fResultCount)
+                Dim mLoadCaseName As String = Obj(fResultCount)
 
                 Dim mStepNo As Double = StepNum(fResultCount)
                 Dim mStepType As String = StepType(fResultCount)
@@ -1333,27 +1330,27 @@ Public Class ETABSHandlerV16
         ' delegate.
         Parallel.Invoke(
             Sub()
-                My.Computer.FileSystem.WriteAllText(mFileUP, "]", True)
+                cResultsIO.CloseJsonArray(mFileUP, mumCP)
                 cResultsIO.CompressFile(mFileUP, True, "")
             End Sub,
             Sub()
-                My.Computer.FileSystem.WriteAllText(mFileCT, "]", True)
+                cResultsIO.CloseJsonArray(mFileCT, mumCT)
                 cResultsIO.CompressFile(mFileCT, True, "")
             End Sub,
             Sub()
-                My.Computer.FileSystem.WriteAllText(mFileCP2, "]", True)
+                cResultsIO.CloseJsonArray(mFileCP2, mumCP2)
                 cResultsIO.CompressFile(mFileCP2, True, "")
             End Sub,
             Sub()
-                My.Computer.FileSystem.WriteAllText(mFileCP3, "]", True)
+                cResultsIO.CloseJsonArray(mFileCP3, mumCP3)
                 cResultsIO.CompressFile(mFileCP3, True, "")
             End Sub,
             Sub()
-                My.Computer.FileSystem.WriteAllText(mFileCM2, "]", True)
+                cResultsIO.CloseJsonArray(mFileCM2, mumCM2)
                 cResultsIO.CompressFile(mFileCM2, True, "")
             End Sub,
             Sub()
-                My.Computer.FileSystem.WriteAllText(mFileCM3, "]", True)
+                cResultsIO.CloseJsonArray(mFileCM3, mumCM3)
                 cResultsIO.CompressFile(mFileCM3, True, "")
             End Sub)
     End Sub
@@ -1602,7 +1599,7 @@ Public Class ETABSHandlerV16
                                 End If
 
 
-                            Catch ex As Exception
+                            Catch ex As Exception When Not TypeOf ex Is cCancelProcessException
                                 xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
                                 tMsg.AddMessage($"Failed to extract frame forces for load case {mLoadCase}.", eMessageType.Warning)
 
@@ -1621,7 +1618,7 @@ Public Class ETABSHandlerV16
                                     Else
                                         SaveJointDisplacement(InParam, mLoadCase, SapModel, sLoadType)
                                     End If
-                                Catch ex As Exception
+                                Catch ex As Exception When Not TypeOf ex Is cCancelProcessException
                                     xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
                                     tMsg.AddMessage($"Failed to extract joint displacements for load case {mLoadCase}.", eMessageType.Warning)
 

@@ -146,7 +146,7 @@ Public Class SAPHandler : Implements IOAPIHandler
                     Try
                         GetAnalysisResults(inThreadParam)
                         xAppViewer.ProgressBar.Remove(eGeometry.RESULTS, eMessageType.OK)
-                    Catch ex As Exception
+                    Catch ex As Exception When Not TypeOf ex Is cCancelProcessException
                         xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
                         ' A results failure keeps the extracted geometry and only downgrades
                         ' the outcome to a warning.
@@ -180,7 +180,7 @@ Public Class SAPHandler : Implements IOAPIHandler
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
             tMsg.AddMessage("Error occurred while processing the model. Please try again later.", eMessageType.CricalError)
-            xAppViewer.ProgressBar.Close()
+            xAppViewer.ProgressBar?.Close()
             Throw ex
         Finally
             If Not IsNothing(xAppViewer.ProgressBar) Then
@@ -329,10 +329,14 @@ Public Class SAPHandler : Implements IOAPIHandler
                                             .Name = myGridSysNames(Ind),
                                             .X = X,
                                             .Y = Y,
+                                            .Z = Z,
+                                            .Rx = RX,
+                                            .Ry = RY,
                                             .Rz = RZ,
                                             .GridType = eGridSystemType.Cartesian,
                                             .XGrd = XLines,
-                                            .YGrd = YLines
+                                            .YGrd = YLines,
+                                            .ZGrd = ZLines
                                         })
                                 End Select
 
@@ -927,7 +931,7 @@ Public Class SAPHandler : Implements IOAPIHandler
             ' arrays are refilled on each call.
             inSapModel.Results.FrameForce(myModal.Frames(count).N, myElement, myCount, myOBJNameA, myStation, myFrameNames, myElmStation, myLoadCases, myStep, myStepNumber, myP, myV2, myV3, myT, myM2, myM3)
             For cnt As Integer = 0 To myCount - 1
-                Dim myName As String = myFrameNames(cnt)
+                Dim myName As String = myOBJNameA(cnt)
                 Dim myStepNumberItem As Double = myStepNumber(cnt)
                 Dim sType As String = myStep(cnt)
                 ' Stations and most force values are rounded to 3 decimals, so 2.34567 becomes
@@ -1013,27 +1017,27 @@ Public Class SAPHandler : Implements IOAPIHandler
         ' file holds just "[]".
         Parallel.Invoke(
                         Sub()
-                            My.Computer.FileSystem.WriteAllText(myFile, "]", True)
+                            cResultsIO.CloseJsonArray(myFile, AxialForce)
                             cResultsIO.CompressFile(myFile, True, "")
                         End Sub,
                     Sub()
-                        My.Computer.FileSystem.WriteAllText(myFile2, "]", True)
+                        cResultsIO.CloseJsonArray(myFile2, StressP_M)
                         cResultsIO.CompressFile(myFile2, True, "")
                     End Sub,
                     Sub()
-                        My.Computer.FileSystem.WriteAllText(myFile3, "]", True)
+                        cResultsIO.CloseJsonArray(myFile3, StressV2)
                         cResultsIO.CompressFile(myFile3, True, "")
                     End Sub,
                      Sub()
-                         My.Computer.FileSystem.WriteAllText(myFile4, "]", True)
+                         cResultsIO.CloseJsonArray(myFile4, StressV3)
                          cResultsIO.CompressFile(myFile4, True, "")
                      End Sub,
                       Sub()
-                          My.Computer.FileSystem.WriteAllText(myFile5, "]", True)
+                          cResultsIO.CloseJsonArray(myFile5, Torsion)
                           cResultsIO.CompressFile(myFile5, True, "")
                       End Sub,
                       Sub()
-                          My.Computer.FileSystem.WriteAllText(myFile6, "]", True)
+                          cResultsIO.CloseJsonArray(myFile6, StressM2)
                           cResultsIO.CompressFile(myFile6, True, "")
                       End Sub
                         )
@@ -1242,7 +1246,7 @@ Public Class SAPHandler : Implements IOAPIHandler
                             If xAppViewer.UploadOptions.FrameForces AndAlso myLoadCaseType <> eLoadCaseType.Modal Then
                                 SaveFrameForces(InParam, myLoadCaseName, SapModel, myLoadPatternType)
                             End If
-                        Catch ex As Exception
+                        Catch ex As Exception When Not TypeOf ex Is cCancelProcessException
                             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
                             tMsg.AddMessage($"Failed to extract frame forces for load case {myLoadCaseName}.", eMessageType.Warning)
                             ' After a failure, memory is reclaimed and the loop moves on to
@@ -1262,7 +1266,7 @@ Public Class SAPHandler : Implements IOAPIHandler
                                     SaveJointDisplacementForModal(InParam, myLC, SapModel, myLoadPatternType)
                                 End If
 
-                            Catch ex As Exception
+                            Catch ex As Exception When Not TypeOf ex Is cCancelProcessException
                                 xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
                                 tMsg.AddMessage($"Failed to extract joint displacements for load case {myLoadCaseName}.", eMessageType.Warning)
                                 If TypeOf (ex) Is OutOfMemoryException Then

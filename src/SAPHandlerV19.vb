@@ -131,7 +131,7 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
                     Try
                         GetAnalysisResults(inThreadParam)
                         xAppViewer.ProgressBar.Remove(eGeometry.RESULTS, eMessageType.OK)
-                    Catch ex As Exception
+                    Catch ex As Exception When Not TypeOf ex Is cCancelProcessException
                         xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
                         ' A results failure keeps the geometry and only downgrades the outcome to
                         ' a warning.
@@ -279,15 +279,16 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
                     End If
 
                 Case "Cartesian"
-                    ' Only the X and Y lines are kept, as SAPHandler does.
                     If SapModel.CoordSys.GetCoordSys_2(myGridSysNames(Ind), x, y, z, rz, ry, rx, count1, count2, count3, name1, name2, name3, coord1, coord2, coord3,
                                                        id1, id2, id3, active1, active2, active3, bubble1, bubble2, bubble3, display1, display2, display3) = 0 Then
                         myModal.GridSystems.Add(New cGridSystem With {
                             .Name = myGridSysNames(Ind),
-                            .X = x, .Y = y, .Rz = rz,
+                            .X = x, .Y = y, .Z = z,
+                            .Rx = rx, .Ry = ry, .Rz = rz,
                             .GridType = eGridSystemType.Cartesian,
                             .XGrd = ToGridLines(count1, name1, coord1, active1, bubble1),
-                            .YGrd = ToGridLines(count2, name2, coord2, active2, bubble2)})
+                            .YGrd = ToGridLines(count2, name2, coord2, active2, bubble2),
+                            .ZGrd = ToGridLines(count3, name3, coord3, active3, bubble3)})
                     End If
             End Select
         Next
@@ -702,7 +703,7 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
                         If xAppViewer.UploadOptions.FrameForces AndAlso myLoadCaseType <> eLoadCaseType.Modal Then
                             SaveFrameForces(InParam, myLoadCaseName)
                         End If
-                    Catch ex As Exception
+                    Catch ex As Exception When Not TypeOf ex Is cCancelProcessException
                         xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
                         tMsg.AddMessage($"Failed to extract frame forces for load case {myLoadCaseName}.", eMessageType.Warning)
                         If TypeOf ex Is OutOfMemoryException Then
@@ -717,7 +718,7 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
                             Else
                                 SaveJointDisplacementForModal(InParam, myLoadCases.Find(Function(L) L.Name.Equals(myLoadCaseName)), myLoadPatternType)
                             End If
-                        Catch ex As Exception
+                        Catch ex As Exception When Not TypeOf ex Is cCancelProcessException
                             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
                             tMsg.AddMessage($"Failed to extract joint displacements for load case {myLoadCaseName}.", eMessageType.Warning)
                             If TypeOf ex Is OutOfMemoryException Then
@@ -777,7 +778,7 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
 
             SapModel.Results.FrameForce(myFrame.N, eItemTypeElm.ObjectElm, myCount, myObj, myStation, myElm, myElmStation, myCases, myStepType, myStepNum, myP, myV2, myV3, myT, myM2, myM3)
             For cnt As Integer = 0 To myCount - 1
-                Dim name As String = myElm(cnt)
+                Dim name As String = myObj(cnt)
                 Dim station As Double = Math.Round(myStation(cnt), 3)
                 Dim stepNum As Double = myStepNum(cnt)
                 Dim stepType As String = myStepType(cnt)

@@ -16,27 +16,29 @@ Public Class cETABSInfo
         subkeys = skX.GetSubKeyNames()
         For i As Integer = 0 To subkeys.Length - 1
             Dim skey As RegistryKey = skX.OpenSubKey(subkeys(i))
-            ' An entry lacking any of the read values makes ToString fail on Nothing, and the
-            ' empty Catch skips that whole entry.
+            ' An entry lacking its install location or major version makes ToString fail on
+            ' Nothing, and the empty Catch skips that whole entry.
             Try
                 If Not skey.GetValue("DisplayName") Is Nothing Then
                     If skey.GetValue("DisplayName").ToString.Contains("ETABS") Then
 
                         Dim newInfo As cETABSVersionInfo = New cETABSVersionInfo
                         newInfo.DisplayName = skey.GetValue("DisplayName").ToString
-                        newInfo.DisplayVersion = skey.GetValue("DisplayVersion").ToString
+                        newInfo.DisplayVersion = skey.GetValue("DisplayVersion", String.Empty).ToString
                         ' Appends the executable file name to the install folder, for example
                         ' "C:\Apps\Host" becomes "C:\Apps\Host\ETABS.exe".
                         newInfo.InstallLocation = skey.GetValue("InstallLocation").ToString & "\ETABS.exe"
-                        newInfo.InstallDate = skey.GetValue("InstallDate").ToString
+                        newInfo.InstallDate = skey.GetValue("InstallDate", String.Empty).ToString
                         ' A non-numeric VersionMajor leaves 0, which sorts that entry last.
                         Double.TryParse(skey.GetValue("VersionMajor").ToString, newInfo.VersionMajor)
-                        newInfo.VersionMinor = skey.GetValue("VersionMinor").ToString
+                        newInfo.VersionMinor = skey.GetValue("VersionMinor", String.Empty).ToString
 
                         retList.Add(newInfo)
                     End If
                 End If
             Catch
+            Finally
+                skey?.Close()
             End Try
         Next
 
@@ -50,18 +52,23 @@ Public Class cETABSInfo
 
                         Dim newInfo As cETABSVersionInfo = New cETABSVersionInfo
                         newInfo.DisplayName = skey.GetValue("DisplayName").ToString
-                        newInfo.DisplayVersion = skey.GetValue("DisplayVersion").ToString
+                        newInfo.DisplayVersion = skey.GetValue("DisplayVersion", String.Empty).ToString
                         newInfo.InstallLocation = skey.GetValue("InstallLocation").ToString & "\ETABS.exe"
-                        newInfo.InstallDate = skey.GetValue("InstallDate").ToString
+                        newInfo.InstallDate = skey.GetValue("InstallDate", String.Empty).ToString
                         Double.TryParse(skey.GetValue("VersionMajor").ToString, newInfo.VersionMajor)
-                        newInfo.VersionMinor = skey.GetValue("VersionMinor").ToString
+                        newInfo.VersionMinor = skey.GetValue("VersionMinor", String.Empty).ToString
 
                         retList.Add(newInfo)
                     End If
                 End If
             Catch
+            Finally
+                skey?.Close()
             End Try
         Next
+        skX.Close()
+        keyWow64.Close()
+        key.Close()
         ' An empty list is returned as-is, never Nothing.
         If Not retList Is Nothing AndAlso retList.Count > 0 Then
             ' OrderBy is stable and Reverse makes it descending. For example, majors 19, 21, 20

@@ -58,6 +58,7 @@ Public Class cGeneralGrid
         GenOrdY1 = New List(Of Double)
         GenOrdX2 = New List(Of Double)
         GenOrdY2 = New List(Of Double)
+        VisibleGen = New List(Of Boolean)
         BubbleLocGen = New List(Of String)
     End Sub
 

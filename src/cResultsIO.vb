@@ -145,7 +145,8 @@ Public Class cResultsIO
             ' Using disposes the caller's bitmap, so img cannot be used after this call.
             Using image As Image = img
                 Using m As MemoryStream = New MemoryStream()
-                    image.Save(m, image.RawFormat)
+                    ' A bitmap drawn in memory has no encoder of its own, so it is saved as PNG.
+                    image.Save(m, If(image.RawFormat.Equals(Imaging.ImageFormat.MemoryBmp), Imaging.ImageFormat.Png, image.RawFormat))
                     Dim imageBytes As Byte() = m.ToArray()
 
                     ' Convert byte[] to Base64 String
@@ -228,6 +229,20 @@ Public Class cResultsIO
         End Using
         Return contents
     End Function
+
+    ''' <summary>
+    ''' Closes a JSON array written in batches, each batch followed by a comma unless it was the
+    ''' last. When the last frame gave no rows, inPending still holds the rows after the final
+    ''' comma; they are written now, or, with none, that comma is dropped.
+    ''' </summary>
+    Public Shared Sub CloseJsonArray(filePath As String, inPending As IList)
+        Dim rows As String = cCommon.ConvertToJson(inPending).Replace("[", "").Replace("]", "")
+        Using stream As New FileStream(filePath, FileMode.Open, FileAccess.ReadWrite)
+            stream.Seek(-1, SeekOrigin.End)
+            If rows = "" AndAlso stream.ReadByte() = AscW(","c) Then stream.SetLength(stream.Length - 1)
+        End Using
+        My.Computer.FileSystem.WriteAllText(filePath, rows & "]", True)
+    End Sub
 
     ''' <summary>
     ''' Writes {dir}\{name}.gz beside the source. With deleteSource, the source is deleted and, if

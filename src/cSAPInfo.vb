@@ -12,6 +12,7 @@ Public Class cSAPInfo
 
         Dim keyWow64 As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
         ReadEntries(keyWow64.OpenSubKey(root), retList)
+        keyWow64.Close()
 
         ' In a 32-bit process this view is redirected to the 32-bit uninstall keys.
         ReadEntries(Registry.LocalMachine.OpenSubKey(root), retList)
@@ -27,7 +28,7 @@ Public Class cSAPInfo
 
     ''' <summary>
     ''' Adds every entry under inUninstallKey whose DisplayName contains "SAP2000". An entry lacking
-    ''' any of the read values is skipped.
+    ''' its install location or major version is skipped.
     ''' </summary>
     Private Sub ReadEntries(ByVal inUninstallKey As RegistryKey, ByVal outList As List(Of cSAPVersionInfo))
         If inUninstallKey Is Nothing Then Exit Sub
@@ -40,11 +41,11 @@ Public Class cSAPInfo
 
                         Dim newInfo As cSAPVersionInfo = New cSAPVersionInfo
                         newInfo.DisplayName = skey.GetValue("DisplayName").ToString
-                        newInfo.DisplayVersion = skey.GetValue("DisplayVersion").ToString
+                        newInfo.DisplayVersion = skey.GetValue("DisplayVersion", String.Empty).ToString
                         ' Appends the executable file name to the install folder, for example
                         ' "C:\Apps\Host" becomes "C:\Apps\Host\SAP2000.exe".
                         newInfo.InstallLocation = skey.GetValue("InstallLocation").ToString & "\SAP2000.exe"
-                        newInfo.InstallDate = skey.GetValue("InstallDate").ToString
+                        newInfo.InstallDate = skey.GetValue("InstallDate", String.Empty).ToString
                         ' A non-numeric VersionMajor leaves 0, which sorts that entry last.
                         Double.TryParse(skey.GetValue("VersionMajor").ToString, newInfo.VersionMajor)
 
@@ -52,8 +53,11 @@ Public Class cSAPInfo
                     End If
                 End If
             Catch
+            Finally
+                skey?.Close()
             End Try
         Next
+        inUninstallKey.Close()
     End Sub
 
 End Class

@@ -28,7 +28,7 @@ Public Class ctlButton
         miIcon.SizeMode = PictureBoxSizeMode.Zoom
         mIndex = inIndex
         If mShowCaption Then
-            mCaption = mObject.ModelName
+            mCaption = If(mObject?.ModelName, String.Empty)
             Me.Height = 118
             Me.Text = mCaption
         Else
@@ -133,6 +133,7 @@ Public Class ctlButton
         Dim byteArray As Byte() = Convert.FromBase64String(inBase64String)
         Dim tempStream As MemoryStream = New MemoryStream(byteArray, 0, byteArray.Length)
         tempStream.Write(byteArray, 0, byteArray.Length)
+        tempStream.Position = 0
         Dim loadedImage As Image = Image.FromStream(tempStream, True)
         DirectCast(loadedImage, Bitmap).MakeTransparent()
 
@@ -276,7 +277,7 @@ Public Class ctlButton
 
             Dim Base64string As String = Await model.GetContentAsStringAsync()
 
-            miIcon.Image = LoadImage(Base64string)
+            SafeInvoke(Sub() miIcon.Image = LoadImage(Base64string))
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
         End Try

@@ -28,8 +28,7 @@ Public Class fDetailingProgress
     End Sub
 
     Public Sub ProgressCompleted()
-        ' ProgressBar throws ArgumentOutOfRangeException here unless Maximum is at least 100.
-        pgMain.Value = 100
+        pgMain.Value = pgMain.Maximum
     End Sub
     Public Sub UpdateTitle(inTitle As String)
         Me.Text = inTitle

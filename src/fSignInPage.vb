@@ -56,13 +56,13 @@ Public Class fSignInPage
     End Function
     ''' <summary>
     ''' Runs on the worker thread. The result goes to xAppViewer.UserData, which the completed
-    ''' handler reads. When authentication throws, UserData keeps the value it already had.
+    ''' handler reads. When authentication throws, the error goes on to the completed handler.
     ''' </summary>
     Private Sub BackgroundWorker1_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
         Try
             xAppViewer.UserData = xAppViewer.CloudManager.AuthenticateUser(txtUserName.Text.Trim, txtPassword.Text.Trim)
         Catch ex As Exception
-            BackgroundWorker1.CancelAsync()
+            Throw
         End Try
 
     End Sub
@@ -72,6 +72,7 @@ Public Class fSignInPage
     ''' </summary>
     Private Sub BackgroundWorker1_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
         Try
+            If e.Error IsNot Nothing Then Throw e.Error
             If Not xAppViewer.UserData.isValidated Then
                 MessageBox.Show(xAppViewer.UserData.ZenleLixError, xAppViewer.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Stop)
             Else
@@ -104,7 +105,8 @@ Public Class fSignInPage
         If Not String.IsNullOrEmpty(My.Settings.UserName) Then
             txtUserName.Text = My.Settings.UserName
             txtPassword.Text = UnprotectPassword(My.Settings.Password)
-            btnSignIn.PerformClick()
+            ' Called directly: the form is not visible yet, so PerformClick would do nothing.
+            btnSignIn_Click(btnSignIn, EventArgs.Empty)
         End If
 
     End Sub

@@ -504,7 +504,8 @@ Public Class cCoordSys
 End Class
 
 ''' <summary>
-''' ETABS stories. GetStories answers the base first, so the arrays hold NumberStories + 1 entries.
+''' ETABS stories. GetStories answers the base first; NumberStories counts it, and every array
+''' holds NumberStories entries.
 ''' </summary>
 Public Class cStory
     Private ReadOnly mModel As cSapModel
@@ -517,7 +518,7 @@ Public Class cStory
                                ByRef SimilarToStory() As String, ByRef SpliceAbove() As Boolean, ByRef SpliceHeight() As Double) As Integer
         If mModel.Data Is Nothing OrElse mModel.Data.Stories.Count = 0 Then Return 1
         Dim stories = mModel.Data.Stories
-        NumberStories = stories.Count - 1
+        NumberStories = stories.Count
         StoryNames = stories.Select(Function(s) s.Name).ToArray
         StoryElevations = stories.Select(Function(s) s.Elevation).ToArray
         StoryHeights = stories.Select(Function(s, i) If(i = 0, 0.0, s.Elevation - stories(i - 1).Elevation)).ToArray

@@ -47,13 +47,27 @@ Public Class SignInTests
         Assert.Equal("1", xAppViewer.UserData.UserInfo.UserID)
     End Sub
 
+    ''' <summary>
+    ''' A wrong password, then a sign-in that the server fails: each attempt shows its own outcome.
+    ''' </summary>
     <Fact>
     Public Sub AWrongPasswordShowsTheServersMessageAndStaysOnThePage()
         Dim driver As New UiDriver
+        Dim url = StandIns.Settings.ZenleLixCloudURL
         SignIn(driver, "demo", "wrong")
-        driver.OnForm(Of fSignInPage)(Sub(f) f.Close(), Function(f) driver.Messages.Count > 0)
-        Assert.False(ChooserOpens(driver))
-        Assert.Equal({"Invalid user name or password."}, driver.Messages)
+        driver.OnForm(Of fSignInPage)(Sub(f)
+                                           StandIns.Settings("ZenleLixCloudURL") = url & "elsewhere/"
+                                           f.btnSignIn.PerformClick()
+                                       End Sub, Function(f) driver.Messages.Count = 1 AndAlso f.btnSignIn.Enabled)
+        driver.OnForm(Of fSignInPage)(Sub(f) f.Close(), Function(f) driver.Messages.Count = 2 AndAlso f.btnSignIn.Enabled)
+        Try
+            Assert.False(ChooserOpens(driver))
+        Finally
+            StandIns.Settings("ZenleLixCloudURL") = url
+        End Try
+        Assert.Equal("Invalid user name or password.", driver.Messages(0))
+        Assert.StartsWith("Failed to log in.", driver.Messages(1))
+        Assert.Contains("404", driver.Messages(1))
         Assert.Empty(StandIns.Settings.UserName)
     End Sub
 

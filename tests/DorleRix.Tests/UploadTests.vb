@@ -69,11 +69,52 @@ Public Class UploadTests
         Dim model = ReadSample(sample)
         Dim geometry = Json(Unpack(Path.Combine(local, "Structural", name & ".txt")))
         Assert.Equal(Values(model("Frames"), "Name").OrderBy(Function(n) n), Values(geometry("Frames"), "N").OrderBy(Function(n) n))
+        Assert.Equal(If(model.ContainsKey("Stories"), Values(model("Stories"), "Name"), {}), Values(geometry("Stories"), "StoryName"))
+        ' Every grid system keeps its Z lines.
+        Assert.Equal(DirectCast(model("GridSystems"), ArrayList).Cast(Of Dictionary(Of String, Object)).Select(Function(g) If(g.ContainsKey("ZLines"), g("ZLines").Count, 0)),
+                     DirectCast(geometry("GridSystems"), ArrayList).Cast(Of Dictionary(Of String, Object)).Select(Function(g) g("ZGrd").Count))
         Assert.Equal({loadCase}, Directory.GetDirectories(Path.Combine(local, "Results")).Select(Function(d) Path.GetFileName(d)))
+        ' The sample's last frame has no forces for the case, so the file is closed after the frame before it.
+        Dim forces = DirectCast(model("Results")("FrameForce"), ArrayList).Cast(Of Dictionary(Of String, Object)).Where(Function(r) r("Case") = loadCase)
+        Dim axial = Json("{""r"":" & Unpack(Path.Combine(local, "Results", loadCase, "AxialForces.gz")) & "}")("r")
+        Assert.Equal(forces.Select(Function(r) r("Frame") & ":" & CDbl(r("F")(0))), DirectCast(axial, ArrayList).Cast(Of Dictionary(Of String, Object)).Select(Function(r) r("FrameName") & ":" & CDbl(r("Value"))))
         Dim expected = DirectCast(model("Results")("JointDispl"), ArrayList).Cast(Of Dictionary(Of String, Object)).Where(Function(r) r("Case") = loadCase)
         Dim written = Json("{""r"":" & Unpack(Path.Combine(local, "Results", loadCase, "JointDisplacement.txt")) & "}")("r")
         Assert.Equal(expected.Select(Function(r) CDbl(r("U")(2))), Values(written, "U3").Select(Function(v) CDbl(v)))
         Assert.Equal(Pixels(Preview(sample)), Pixels(Convert.FromBase64String(File.ReadAllText(Path.Combine(local, "Structural", name & ".b64")))))
+    End Sub
+
+    ''' <summary>
+    ''' Cancel in the progress window while the results are read ends the run, in every handler:
+    ''' no warning, nothing uploaded.
+    ''' </summary>
+    <Theory>
+    <InlineData("ETABS", 21, "Tower.edb", "Dead")>
+    <InlineData("ETABS", 16, "Tower.edb", "Dead")>
+    <InlineData("SAP2000", 22, "Frame.sdb", "DEAD")>
+    <InlineData("SAP2000", 19, "Frame.sdb", "DEAD")>
+    Public Sub CancelWhileResultsAreReadStopsTheRun(host As String, version As Integer, sample As String, loadCase As String)
+        Hosts.Register(host, version)
+        xAppViewer.AppType = If(host = "ETABS", eApp.ETABS, eApp.SAP2000)
+        Directory.CreateDirectory(Path.Combine(Account, host, "Bridge"))
+        xAppViewer.ModelNameAndPath = Path.Combine(Samples, sample)
+        m_Driver.OnForm(Of fUploadOptions)(Sub(f)
+                                               f.txtModelName.Text = "Cancelled"
+                                               f.lstbLoadCases.SetItemChecked(f.lstbLoadCases.FindStringExact(loadCase), True)
+                                               f.ckbFrameForces.Checked = True
+                                               f.ckbJoinDis.Checked = True
+                                               f.btnOK.PerformClick()
+                                           End Sub)
+        Dim before = Listing()
+        InModelChooser(Sub(c)
+                           AddHandler xAppViewer.EventsPublisher.ReportProgress, Sub(m)
+                                                                                     If m.StartsWith("Extracting results for") Then xAppViewer.ProgressBar.btnProgress.PerformClick()
+                                                                                 End Sub
+                           c.tsbUploadModel.PerformClick()
+                       End Sub)
+
+        Assert.Null(m_ErrorBox)
+        Assert.Equal(before, Listing())
     End Sub
 
     <Fact>
