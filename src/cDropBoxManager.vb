@@ -60,11 +60,11 @@ Public Class cDropboxManager
                     Directory.CreateDirectory(xAppViewer.TempPath)
                 End If
                 ' FileMode.Create replaces any earlier file with the same name.
-                Dim newFile As New FileStream(filePath, FileMode.Create, FileAccess.Write, FileShare.ReadWrite)
-                ' WriteTo copies the whole buffer regardless of the stream position, so the read
-                ' above does not shorten the file.
-                ss.WriteTo(newFile)
-                newFile.Close()
+                Using newFile As New FileStream(filePath, FileMode.Create, FileAccess.Write, FileShare.ReadWrite)
+                    ' WriteTo copies the whole buffer regardless of the stream position, so the read
+                    ' above does not shorten the file.
+                    ss.WriteTo(newFile)
+                End Using
                 ss.Close()
                 isSuccess = True
             End If
@@ -131,11 +131,11 @@ Public Class cDropboxManager
                     Else
                         ' Produces the fixed text, a space, the server's error value and a period.
                         message = message & " " & CType(result, UniValue)("error").ToString & "."
-                        'Raise the Event
-                        RaiseEvent ItemDeleted(False, message)
                     End If
                 End If
             End If
+            'Raise the Event
+            RaiseEvent ItemDeleted(False, message)
         End If
     End Sub
 
@@ -147,7 +147,7 @@ Public Class cDropboxManager
         serverPath = serverPath.Replace("\", "/")
         ' A directory is not uploaded. Only a list_folder request for serverPath is sent, and its
         ' response goes to UploadFileResult.
-        If File.GetAttributes(localPath) = FileAttributes.Directory Or File.GetAttributes(localPath) = (FileAttributes.Directory Or FileAttributes.Compressed) Then
+        If File.GetAttributes(localPath).HasFlag(FileAttributes.Directory) Then
             'Check if path is directory
             Dim auth = New HttpAuthorization(AuthorizationType.Bearer, accessToken)
             Dim serializer = New JavaScriptSerializer
@@ -180,8 +180,12 @@ Public Class cDropboxManager
             Dim body = New HttpParameterCollection()
             body.Add(fs)
 
+            ' The file is closed once the answer is in.
             OAuthUtility.PostAsync(url, body, auth, headers, "application/octet-stream", Nothing, _
-                                       New ExecuteRequestAsyncCallback(AddressOf UploadFile_Result))
+                                       New ExecuteRequestAsyncCallback(Sub(result)
+                                                                           fs.Close()
+                                                                           UploadFile_Result(result)
+                                                                       End Sub))
         End If
     End Sub
 
@@ -194,11 +198,13 @@ Public Class cDropboxManager
             'Raise the Event
             RaiseEvent UploadFileResult(status, message)
         Else
+            ' An answer without an error field, such as a gateway's error page, still fails.
+            message = $"Could not upload the file ({result.StatusCode})."
             If CType(result, UniValue)("error").HasValue Then
                 message = CType(result, UniValue)("error").ToString
-                'Raise the Event
-                RaiseEvent UploadFileResult(status, message)
             End If
+            'Raise the Event
+            RaiseEvent UploadFileResult(status, message)
         End If
     End Sub
 

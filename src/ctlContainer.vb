@@ -21,11 +21,13 @@ Public Class ctlContainer
 
     ''' <summary>
     ''' Also empties the shared UploadedModels list. mCounter is not reset, so new buttons keep
-    ''' counting on.
+    ''' counting on. The removed buttons are disposed.
     ''' </summary>
     Sub Clear()
         xAppViewer.UploadedModels.Clear()
+        Dim removed = miLayout.Controls.Cast(Of Control).ToList()
         miLayout.Controls.Clear()
+        removed.ForEach(Sub(c) c.Dispose())
     End Sub
 
     ''' <summary>
@@ -56,6 +58,7 @@ Public Class ctlContainer
             If btn IsNot Nothing Then
                 If btn.Wall.ModelID = inModelInfo.ModelID Then
                     miLayout.Controls.Remove(miLayout.Controls(i))
+                    btn.Dispose()
                     xAppViewer.UploadedModels.Remove(inModelInfo)
                     Exit For
                 End If

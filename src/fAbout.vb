@@ -51,7 +51,9 @@ Public Class fAbout
                         Case 1
                             EvalStr = "Windows XP"
                     End Select
-                ' Major versions above 6 match no case and show only the numbers.
+                ' Other major versions above 6 match no case and show only the numbers.
+                Case 10
+                    EvalStr = "Windows 10"
                 Case 6 ' For Windows VISTA, 7, 8, and 10
                     Select Case VerInfo.dwMinorVersion
                         Case 0

@@ -400,9 +400,9 @@ Public Class fModelChooser
             UpdateStaus("Uploading...", True)
             Files = New Dictionary(Of String, String)
             For Each uploadItem In uploadFiles
-                ' A path is taken only when its attributes are exactly Directory, or Directory
-                ' plus Compressed. Plain files in uploadFiles are skipped, and so is their size.
-                If File.GetAttributes(uploadItem) = FileAttributes.Directory Or File.GetAttributes(uploadItem) = (FileAttributes.Directory Or FileAttributes.Compressed) Then
+                ' Only folders are taken, whatever other attributes they carry. Plain files in
+                ' uploadFiles are skipped, and so is their size.
+                If File.GetAttributes(uploadItem).HasFlag(FileAttributes.Directory) Then
                     GetAllFiles(uploadItem, Path.Combine(serverPath, Path.GetFileName(uploadItem)))
                     'Find total file size
                     For Each foundFile As String In My.Computer.FileSystem.GetFiles(uploadItem, Microsoft.VisualBasic.FileIO.SearchOption.SearchAllSubDirectories, "*.*")

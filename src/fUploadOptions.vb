@@ -14,7 +14,7 @@ Public Class fUploadOptions
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         Dim modelName As String = String.Empty
         ErrorProvider1.SetError(txtModelName, "")
-        If String.IsNullOrEmpty(txtModelName.Text) Then
+        If String.IsNullOrWhiteSpace(txtModelName.Text) Then
             ErrorProvider1.SetError(txtModelName, "Name cannot be empty.")
             Exit Sub
         Else
@@ -26,13 +26,12 @@ Public Class fUploadOptions
                 Dim Item As cCloudModelInfo = xAppViewer.UploadedModels.Find(Function(x) x.ModelName.ToLower.Equals(modelName.ToLower))
                 If Item IsNot Nothing Then
                     ' Answering No leaves the dialog open with nothing collected, so the user can
-                    ' enter another name.
+                    ' enter another name. On Yes the data is collected once the old model is deleted.
                     If MessageBox.Show("A model with this name already exists. Do you want to overwrite it?", xAppViewer.ApplicationName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes Then
                         Try
 
                             DeleteExistingModel(Item.ModelPath)
 
-                            CollectData()
                         Catch ex As Exception
                             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
                         End Try
@@ -148,12 +147,16 @@ Public Class fUploadOptions
             FileOperation.DeleteDropboxItem(inPath.ToString, OnlineService.CliendToken)
 
         Catch ex As Exception
-            xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
+            xAppViewer.HandleException(xMessages.FailedToDeleteModel, ex, eExceptionActions.ShowMessageAndLog, eExceptionLevels.None, Nothing, False)
         End Try
     End Sub
     Private Sub FileOperation_Result(inStatus As Boolean, inMessage As String)
         Try
-            CollectData()
+            If inStatus Then
+                CollectData()
+            Else
+                cCommon.ShowMessage(inMessage, xAppViewer.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
         End Try

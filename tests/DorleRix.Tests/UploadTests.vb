@@ -147,17 +147,50 @@ Public Class UploadTests
         Hosts.Register("ETABS", 21)
         xAppViewer.ModelNameAndPath = Path.Combine(Samples, "Tower.edb")
         m_Driver.Answer("already exists", "Yes")
-        m_Driver.OnForm(Of fUploadOptions)(Sub(f) f.btnOK.PerformClick())
         Dim cloud = Path.Combine(Account, "ETABS", "Tower")
+        ' The options close only once the old model is gone.
+        Dim goneWhenClosed As Boolean = False
+        m_Driver.OnForm(Of fUploadOptions)(Sub(f)
+                                               AddHandler f.FormClosed, Sub() goneWhenClosed = Not Directory.Exists(cloud)
+                                               f.btnOK.PerformClick()
+                                           End Sub)
         Dim done As Boolean = False
         InModelChooser(Sub(c)
                            c.tsbUploadModel.PerformClick()
                            done = WaitFor(Function() Uploaded(Path.Combine(Temp, "Tower"), cloud))
                        End Sub)
 
+        Assert.True(goneWhenClosed)
         Assert.True(done)
         Assert.Equal(Pixels(Preview("Tower.edb")), Pixels(Convert.FromBase64String(File.ReadAllText(Path.Combine(cloud, "Structural", "Tower.b64")))))
         Assert.Equal({"Bridge", "Tower"}, xAppViewer.UploadedModels.Select(Function(m) m.ModelName).OrderBy(Function(n) n))
+    End Sub
+
+    ''' <summary>
+    ''' A read-only model folder, with an empty read-only folder in it, is uploaded like any other.
+    ''' </summary>
+    <Fact>
+    Public Sub AReadOnlyModelFolderIsUploaded()
+        Dim local = Path.Combine(StandIns.Work, "Kept")
+        Directory.CreateDirectory(Path.Combine(local, "Structural"))
+        Directory.CreateDirectory(Path.Combine(local, "Empty"))
+        File.WriteAllText(Path.Combine(local, "Structural", "Kept.b64"), "preview")
+        For Each folder In {local, Path.Combine(local, "Structural"), Path.Combine(local, "Empty")}
+            File.SetAttributes(folder, FileAttributes.Directory Or FileAttributes.ReadOnly)
+        Next
+        Dim done As Boolean = False
+        Try
+            InModelChooser(Sub(c)
+                               c.Upload({local}, xAppViewer.CloudStorageDirectory)
+                               done = WaitFor(Function() Uploaded(local, Path.Combine(Account, "ETABS", "Kept")))
+                           End Sub)
+        Finally
+            For Each folder In {local, Path.Combine(local, "Structural"), Path.Combine(local, "Empty")}
+                File.SetAttributes(folder, FileAttributes.Directory)
+            Next
+        End Try
+
+        Assert.True(done)
     End Sub
 
     <Fact>
