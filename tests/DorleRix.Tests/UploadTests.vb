@@ -34,18 +34,29 @@ Public Class UploadTests
     End Sub
 
     ''' <summary>
+    ''' Each handler with the host, version, sample and load case that reach it.
+    ''' </summary>
+    Public Shared ReadOnly EachHandler As Object()() = {
+        New Object() {"ETABS", 21, "Tower.edb", "Dead"}, New Object() {"ETABS", 16, "Tower.edb", "Dead"},
+        New Object() {"SAP2000", 22, "Frame.sdb", "DEAD"}, New Object() {"SAP2000", 19, "Frame.sdb", "DEAD"}}
+
+    ''' <summary>
+    ''' Registers the host and makes its folder in the account hold a model, so the chooser lists one.
+    ''' </summary>
+    Private Shared Sub InstallHost(host As String, version As Integer)
+        Hosts.Register(host, version)
+        xAppViewer.AppType = If(host = "ETABS", eApp.ETABS, eApp.SAP2000)
+        Directory.CreateDirectory(Path.Combine(Account, host, "Bridge"))
+    End Sub
+
+    ''' <summary>
     ''' One upload per handler: the version installed picks ETABSHandler (21), ETABSHandlerV16 (16),
     ''' SAPHandler (22) or SAPHandlerV19 (19). The file is picked in the file dialog.
     ''' </summary>
     <Theory>
-    <InlineData("ETABS", 21, "Tower.edb", "Dead")>
-    <InlineData("ETABS", 16, "Tower.edb", "Dead")>
-    <InlineData("SAP2000", 22, "Frame.sdb", "DEAD")>
-    <InlineData("SAP2000", 19, "Frame.sdb", "DEAD")>
+    <MemberData(NameOf(EachHandler))>
     Public Sub UploadsThroughTheNewestHostsHandler(host As String, version As Integer, sample As String, loadCase As String)
-        Hosts.Register(host, version)
-        xAppViewer.AppType = If(host = "ETABS", eApp.ETABS, eApp.SAP2000)
-        Directory.CreateDirectory(Path.Combine(Account, host, "Bridge"))
+        InstallHost(host, version)
         Dim name = Path.GetFileNameWithoutExtension(sample) & version
         Dim local = Path.Combine(Temp, name)
         Dim cloud = Path.Combine(Account, host, name)
@@ -89,14 +100,9 @@ Public Class UploadTests
     ''' no warning, nothing uploaded.
     ''' </summary>
     <Theory>
-    <InlineData("ETABS", 21, "Tower.edb", "Dead")>
-    <InlineData("ETABS", 16, "Tower.edb", "Dead")>
-    <InlineData("SAP2000", 22, "Frame.sdb", "DEAD")>
-    <InlineData("SAP2000", 19, "Frame.sdb", "DEAD")>
+    <MemberData(NameOf(EachHandler))>
     Public Sub CancelWhileResultsAreReadStopsTheRun(host As String, version As Integer, sample As String, loadCase As String)
-        Hosts.Register(host, version)
-        xAppViewer.AppType = If(host = "ETABS", eApp.ETABS, eApp.SAP2000)
-        Directory.CreateDirectory(Path.Combine(Account, host, "Bridge"))
+        InstallHost(host, version)
         xAppViewer.ModelNameAndPath = Path.Combine(Samples, sample)
         m_Driver.OnForm(Of fUploadOptions)(Sub(f)
                                                f.txtModelName.Text = "Cancelled"
