@@ -80,16 +80,16 @@ Public Class ETABSHandler
                 Status = SapModel.InitializeNewModel(eUnits.kip_in_F)
 
                 If (Status = 1) Then
-                    xAppViewer.WriteLog("Could not initialize the new model. Please try again later.")
-                    tMsg.AddMessage("Could not initialize the new model. Please try again later.", eMessageType.CricalError)
+                    xAppViewer.WriteLog(xMessages.FailedToInitializeModel)
+                    tMsg.AddMessage(xMessages.FailedToInitializeModel, eMessageType.CricalError)
                     Return tMsg
                 End If
 
-                xAppViewer.Logger.WriteLog("Opening the model...", eLogType.Info, True, True)
+                xAppViewer.Logger.WriteLog(xMessages.OpenModel, eLogType.Info, True, True)
                 Status = SapModel.File.OpenFile(modelNamePath)
                 If (Status = 1) Then
-                    xAppViewer.WriteLog("Could not open the model. Please try again later.")
-                    tMsg.AddMessage("Could not open the model. Please try again later.", eMessageType.CricalError)
+                    xAppViewer.WriteLog(xMessages.FailedToOpenModel)
+                    tMsg.AddMessage(xMessages.FailedToOpenModel, eMessageType.CricalError)
                     Return tMsg
                 End If
 
@@ -122,7 +122,7 @@ Public Class ETABSHandler
             xAppViewer.Logger.WriteLog(String.Empty, eLogType.Info, True, False)
             If GetUploadSetting() Then
 
-                xAppViewer.Logger.WriteLog("Starting data extraction...", eLogType.Info, True, False)
+                xAppViewer.Logger.WriteLog(xMessages.StartingDataExtraction, eLogType.Info, True, False)
                 ' Pending window messages are processed so the log line appears before the
                 ' progress form opens.
                 Application.DoEvents()
@@ -147,7 +147,7 @@ Public Class ETABSHandler
                             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
                             ' A results failure is downgraded to a warning, so the geometry that
                             ' was already saved still counts as a successful upload.
-                            tMsg.AddMessage("Could not extract results. Results will be not be uploaded to the cloud.", eMessageType.Warning)
+                            tMsg.AddMessage(xMessages.ResultNotUploaded, eMessageType.Warning)
                             ' After an out-of-memory failure a collection is forced, so the image
                             ' save and cleanup that follow have memory to work with.
                             If TypeOf ex Is System.OutOfMemoryException Then
@@ -166,13 +166,13 @@ Public Class ETABSHandler
             Else
                 ' Cancelling the options dialog ends the run here. The Finally block still
                 ' restores units and closes ETABS.
-                tMsg.AddMessage("User terminated the process.", eMessageType.UserActionCrical)
+                tMsg.AddMessage(xMessages.UserCanceled, eMessageType.UserActionCrical)
                 Return tMsg
             End If
 
         Catch ex As cCancelProcessException
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-            tMsg.AddMessage("User terminated the process.", eMessageType.CricalError)
+            tMsg.AddMessage(xMessages.UserCanceled, eMessageType.CricalError)
             Throw ex
         Catch ex As System.Runtime.Remoting.RemotingException
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
@@ -182,7 +182,7 @@ Public Class ETABSHandler
             Throw ex
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-            tMsg.AddMessage($"Error occurred while processing the model. Please try again later.", eMessageType.CricalError)
+            tMsg.AddMessage(xMessages.ErrorWhileProcessing, eMessageType.CricalError)
             xAppViewer.ProgressBar?.Close()
             Throw ex
         Finally
@@ -221,7 +221,7 @@ Public Class ETABSHandler
             Dim OUtCome As eMessageType
 
             'extract model and geometry
-            xAppViewer.Logger.WriteLog("Extracting model geometry...", eLogType.Info, True, True)
+            xAppViewer.Logger.WriteLog(xMessages.ExtractingGeometry, eLogType.Info, True, True)
 
             ' Grid extraction has its own Try, so a grid failure only adds a warning and the
             ' remaining geometry is still read.
@@ -340,13 +340,13 @@ Public Class ETABSHandler
                             End Select
                         Next
                     Else
-                        tMsg.AddMessage("Could not extract grid system.", eMessageType.Warning)
+                        tMsg.AddMessage(xMessages.FailedToExtractGrid, eMessageType.Warning)
                     End If
                 End If
 
             Catch ex As Exception
                 xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-                tMsg.AddMessage("Could not extract grid system.", eMessageType.Warning)
+                tMsg.AddMessage(xMessages.FailedToExtractGrid, eMessageType.Warning)
 
             End Try
 
@@ -409,8 +409,8 @@ Public Class ETABSHandler
 
             End If
 
-            xAppViewer.Logger.WriteLog("Model extraction completed.", eLogType.Info, True, True)
-            xAppViewer.Logger.WriteLog("Saving model geometry...", eLogType.Info, True, False)
+            xAppViewer.Logger.WriteLog(xMessages.ModelExtractionComplete, eLogType.Info, True, True)
+            xAppViewer.Logger.WriteLog(xMessages.SavingModelGeometry, eLogType.Info, True, False)
             ' Geometry is saved under the upload model name. The results saved later use the same
             ' name.
             BLogic.SaveETABSModel(InParam.UserId, xAppViewer.UploadOptions.ModelName, myModal)
@@ -444,17 +444,17 @@ Public Class ETABSHandler
         Dim SpliceAbove() As Boolean = Nothing
         Dim SpliceHeight() As Double = Nothing
 
-        xAppViewer.Logger.WriteLog("Extracting stories...", eLogType.Info, True, True)
+        xAppViewer.Logger.WriteLog(xMessages.ExtractingStories, eLogType.Info, True, True)
 
         If SapModel.Story.GetStories(NumberStories, StoryNames, Elevations, Heights, IsMasterStory, SimilarToStory, SpliceAbove, SpliceHeight) = 0 Then
-            xAppViewer.Logger.WriteLog($"{"Total stories"}={NumberStories}", eLogType.Info, True, False)
+            xAppViewer.Logger.WriteLog($"{xMessages.TotalStories}={NumberStories}", eLogType.Info, True, False)
             myModelStats.NoOfStories = NumberStories
 
             For i As Integer = 0 To NumberStories - 1
                 myModal.Stories.Add(New cStoryInfo With {.StoryName = StoryNames(i), .StoryElevation = Elevations(i), .StoryHeight = Heights(i), .IsMasterStory = IsMasterStory(i), .SimilarToStory = SimilarToStory(i), .SpliceAbove = SpliceAbove(i), .SpliceHeight = SpliceHeight(i)})
             Next
         Else
-            tMsg.AddMessage("Could not extract story data. Please try again later.", eMessageType.CricalError)
+            tMsg.AddMessage(xMessages.FailedToExtractStories, eMessageType.CricalError)
         End If
 
     End Sub
@@ -473,7 +473,7 @@ Public Class ETABSHandler
         Dim NumberNames As Integer = 0
         Dim stringName() As String = Nothing
 
-        xAppViewer.Logger.WriteLog("Extracting joints...", eLogType.Info, True, True)
+        xAppViewer.Logger.WriteLog(xMessages.ExtractingPoints, eLogType.Info, True, True)
         ' When results are requested, joints are read as analysis points rather than objects, so
         ' their names match the names used by JointDispl and by the area element point lists.
         If xAppViewer.UploadOptions.SelectedLoadCases.Count > 0 Then
@@ -482,7 +482,7 @@ Public Class ETABSHandler
             SapModel.PointObj.GetNameList(NumberNames, stringName)
         End If
 
-        xAppViewer.Logger.WriteLog($"{"Total joints"}={NumberNames}", eLogType.Info, True, False)
+        xAppViewer.Logger.WriteLog($"{xMessages.TotalPoints}={NumberNames}", eLogType.Info, True, False)
         myModelStats.NoOfPoints = NumberNames
 
 
@@ -562,7 +562,7 @@ Public Class ETABSHandler
         Dim cardinalPoint() As Integer = Nothing
         Dim ItemType As String = "Global"
 
-        xAppViewer.Logger.WriteLog("Extracting frames...", eLogType.Info, True, True)
+        xAppViewer.Logger.WriteLog(xMessages.ExtractingFrames, eLogType.Info, True, True)
 
         Try
 
@@ -628,7 +628,7 @@ Public Class ETABSHandler
                     End If
                 Next
             Else
-                tMsg.AddMessage("Could not extract frames related data. Please try again later.", eMessageType.CricalError)
+                tMsg.AddMessage(xMessages.FailedExtractingFrames, eMessageType.CricalError)
             End If
 
         Catch ex As cCancelProcessException
@@ -637,7 +637,7 @@ Public Class ETABSHandler
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
             ' Any failure other than cancellation becomes a CricalError. ExtractETABSModel then
             ' stops before area objects and before saving.
-            tMsg.AddMessage($"{"Could not extract frames related data. Please try again later."}. {ex.Message}", eMessageType.CricalError)
+            tMsg.AddMessage($"{xMessages.FailedExtractingFrames}. {ex.Message}", eMessageType.CricalError)
         End Try
 
 
@@ -655,7 +655,7 @@ Public Class ETABSHandler
         Dim stringName() As String = Nothing
 
 
-        xAppViewer.Logger.WriteLog("Extracting shells...", eLogType.Info, True, True)
+        xAppViewer.Logger.WriteLog(xMessages.ExtractingAreaObject, eLogType.Info, True, True)
 
         myModal.PropAreas = New List(Of cPropArea)
         ' The properties list is rebuilt from scratch on every run.
@@ -708,9 +708,9 @@ Public Class ETABSHandler
                 SapModel.AreaObj.GetNameList(NumberNames, stringName)
             End If
             myModelStats.NoOfAreaObjects = NumberNames
-            xAppViewer.Logger.WriteLog($"{"Total Shells"}={NumberNames}", eLogType.Info, True, False)
+            xAppViewer.Logger.WriteLog($"{xMessages.TotalAreasObjects}={NumberNames}", eLogType.Info, True, False)
 
-            xAppViewer.Logger.WriteLog("Extracting shells...", eLogType.Info, True, True)
+            xAppViewer.Logger.WriteLog(xMessages.ExtractingAreaObject, eLogType.Info, True, True)
             For ai As Integer = 0 To NumberNames - 1
                 xAppViewer.Logger.WriteLog($"{ai} out of {NumberNames} shells extracted.", eLogType.Info, True, False)
 
@@ -754,7 +754,7 @@ Public Class ETABSHandler
                 End If
             Next
         Else
-            tMsg.AddMessage("Could not extract shells. Please try again later.", eMessageType.Warning)
+            tMsg.AddMessage(xMessages.FailedExtractingArea, eMessageType.Warning)
         End If
 
 
@@ -931,7 +931,7 @@ Public Class ETABSHandler
         Dim NumberItems As Integer = 0
         Dim StoryName As String = String.Empty
         Dim FrameName() As String
-        xAppViewer.Logger.WriteLog("Populating story information.", eLogType.Info, True, False)
+        xAppViewer.Logger.WriteLog(xMessages.PopulatingStories, eLogType.Info, True, False)
 
         For Storycount As Integer = 0 To myModal.Stories.Count - 1
 
@@ -949,7 +949,7 @@ Public Class ETABSHandler
                 Next
 
             Else
-                tMsg.AddMessage("Could not extract story data. Please try again later.", eMessageType.CricalError)
+                tMsg.AddMessage(xMessages.FailedExtractingStoryData, eMessageType.CricalError)
                 Exit Sub
 
             End If
@@ -1618,7 +1618,7 @@ Public Class ETABSHandler
             Application.DoEvents()
             If Not SapModel Is Nothing Then
 
-                xAppViewer.Logger.WriteLog($"Starting results extraction...", eLogType.Info, True, False)
+                xAppViewer.Logger.WriteLog(xMessages.StartResultExtraction, eLogType.Info, True, False)
 
                 Dim GroupName(0) As String
                 Dim FrameName(0) As String
@@ -1760,11 +1760,11 @@ Public Class ETABSHandler
             End If
 
 
-            xAppViewer.Logger.WriteLog("Model results extraction completed.", eLogType.Info, True, False)
+            xAppViewer.Logger.WriteLog(xMessages.ResultExtractionCompleted, eLogType.Info, True, False)
 
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-            xAppViewer.Logger.WriteLog($"{"Could not extract results for model. Please try again later."} {ex.Message}", eLogType.Fatal, True, False)
+            xAppViewer.Logger.WriteLog($"{xMessages.FailedExtractingResults} {ex.Message}", eLogType.Fatal, True, False)
             Throw ex
 
         End Try
@@ -1858,7 +1858,7 @@ Public Class ETABSHandler
 
             Catch ex As Exception
                 xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-                tMsg.AddMessage($"Error occurred while initializing options. Please try again later.", eMessageType.Warning)
+                tMsg.AddMessage(xMessages.OptionsError, eMessageType.Warning)
                 Return False
             End Try
 

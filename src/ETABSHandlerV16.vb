@@ -95,16 +95,16 @@ Public Class ETABSHandlerV16
                     ' these three calls ends the run with a critical error.
                     Status = SapModel.InitializeNewModel(ETABS2016.eUnits.kip_in_F)
                     If Status = 1 Then
-                        xAppViewer.WriteLog("Could not initialize the new model. Please try again later.")
-                        tMsg.AddMessage("Could not initialize the new model. Please try again later.", eMessageType.CricalError)
+                        xAppViewer.WriteLog(xMessages.FailedToInitializeModel)
+                        tMsg.AddMessage(xMessages.FailedToInitializeModel, eMessageType.CricalError)
                         Return tMsg
                     Else
-                        xAppViewer.Logger.WriteLog("Opening the model...", eLogType.Info, True, True)
+                        xAppViewer.Logger.WriteLog(xMessages.OpenModel, eLogType.Info, True, True)
                         Status = SapModel.File.OpenFile(mFileNameWithPath)
 
                         If Status = 1 Then
-                            xAppViewer.WriteLog("Could not open the model. Please try again later.")
-                            tMsg.AddMessage("Could not open the model. Please try again later.", eMessageType.CricalError)
+                            xAppViewer.WriteLog(xMessages.FailedToOpenModel)
+                            tMsg.AddMessage(xMessages.FailedToOpenModel, eMessageType.CricalError)
                             Return tMsg
                         End If
                     End If
@@ -138,7 +138,7 @@ Public Class ETABSHandlerV16
             ' GetUploadSetting returns False when the options dialog is cancelled or fails. That
             ' path is reported as a user termination.
             If GetUploadSetting() Then
-                xAppViewer.Logger.WriteLog("Starting data extraction...", eLogType.Info, True, False)
+                xAppViewer.Logger.WriteLog(xMessages.StartingDataExtraction, eLogType.Info, True, False)
                 ' Lets the log text paint before the progress form is created on the same thread.
                 Application.DoEvents()
 
@@ -164,7 +164,7 @@ Public Class ETABSHandlerV16
                             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
                             ' A results failure is downgraded to a warning, so the geometry
                             ' already saved is still uploaded.
-                            tMsg.AddMessage("Could not extract results. Results will be not be uploaded to the cloud.", eMessageType.Warning)
+                            tMsg.AddMessage(xMessages.ResultNotUploaded, eMessageType.Warning)
                             If TypeOf ex Is OutOfMemoryException Then
                                 GC.Collect()
                             End If
@@ -176,12 +176,12 @@ Public Class ETABSHandlerV16
                 ' critical error from a geometry step.
                 xAppViewer.SaveImageFile(inThreadParam.UserID, xAppViewer.UploadOptions.ModelName, mFileNameWithPath)
             Else
-                tMsg.AddMessage("User terminated the process.", eMessageType.UserActionCrical)
+                tMsg.AddMessage(xMessages.UserCanceled, eMessageType.UserActionCrical)
                 Return tMsg
             End If
         Catch ex As cCancelProcessException
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-            tMsg.AddMessage("User terminated the process.", eMessageType.CricalError)
+            tMsg.AddMessage(xMessages.UserCanceled, eMessageType.CricalError)
             ' Cancellation is logged and rethrown so the caller can tell it apart from an ordinary
             ' failure.
             Throw ex
@@ -193,7 +193,7 @@ Public Class ETABSHandlerV16
             Throw rE
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-            tMsg.AddMessage("Error occurred while processing the model. Please try again later.", eMessageType.CricalError)
+            tMsg.AddMessage(xMessages.ErrorWhileProcessing, eMessageType.CricalError)
             xAppViewer.ProgressBar?.Close()
             Throw ex
         Finally
@@ -230,7 +230,7 @@ Public Class ETABSHandlerV16
             Dim mCount As Integer = 0
             Dim mArrNames() As String = Nothing
 
-            xAppViewer.Logger.WriteLog("Extracting model geometry...", eLogType.Info, True, True)
+            xAppViewer.Logger.WriteLog(xMessages.ExtractingGeometry, eLogType.Info, True, True)
 
             ' Grid problems only produce a warning, so a model without readable grids still goes
             ' through.
@@ -353,12 +353,12 @@ Public Class ETABSHandlerV16
                             End If
                         Next
                     Else
-                        tMsg.AddMessage("Could not extract grid system.", eMessageType.Warning)
+                        tMsg.AddMessage(xMessages.FailedToExtractGrid, eMessageType.Warning)
                     End If
                 End If
             Catch ex As Exception
                 xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-                tMsg.AddMessage("Could not extract grid system.", eMessageType.Warning)
+                tMsg.AddMessage(xMessages.FailedToExtractGrid, eMessageType.Warning)
             End Try
 
             ' Materials are read whether or not grids were requested. They are extracted before
@@ -420,9 +420,9 @@ Public Class ETABSHandlerV16
             End If
 
             'Save model information
-            xAppViewer.Logger.WriteLog("Model extraction completed.", eLogType.Info, True, True)
+            xAppViewer.Logger.WriteLog(xMessages.ModelExtractionComplete, eLogType.Info, True, True)
 
-            xAppViewer.Logger.WriteLog("Saving model geometry...", eLogType.Info, True, False)
+            xAppViewer.Logger.WriteLog(xMessages.SavingModelGeometry, eLogType.Info, True, False)
             ' Geometry is saved under UploadOptions.ModelName. GetAnalysisResults later writes
             ' results under the same name.
             BLogic.SaveETABSModel(InParam.UserID, xAppViewer.UploadOptions.ModelName, myModal)
@@ -446,11 +446,11 @@ Public Class ETABSHandlerV16
         Dim mStoryElevation(), mStoryHeight(), mSpliceHeight() As Double
         Dim mIsMasterStory(), mSpliceAbove() As Boolean
 
-        xAppViewer.Logger.WriteLog("Extracting stories...", eLogType.Info, True, True)
+        xAppViewer.Logger.WriteLog(xMessages.ExtractingStories, eLogType.Info, True, True)
 
 
         If (SapModel.Story.GetStories(mNoOfStories, mStoryNames, mStoryElevation, mStoryHeight, mIsMasterStory, mSimilarStoryName, mSpliceAbove, mSpliceHeight) = 0) Then
-            xAppViewer.Logger.WriteLog(String.Format("{0}={1}", "Total stories", mNoOfStories.ToString), eLogType.Info, True, False)
+            xAppViewer.Logger.WriteLog(String.Format("{0}={1}", xMessages.TotalStories, mNoOfStories.ToString), eLogType.Info, True, False)
             ' NoOfStories is the count reported by ETABS, as returned by GetStories.
             myModelStats.NoOfStories = mNoOfStories
 
@@ -459,7 +459,7 @@ Public Class ETABSHandlerV16
                 myModal.Stories.Add(mStory)
             Next
         Else
-            tMsg.AddMessage("Could not extract story data. Please try again later.", eMessageType.CricalError)
+            tMsg.AddMessage(xMessages.FailedToExtractStories, eMessageType.CricalError)
         End If
 
     End Sub
@@ -473,7 +473,7 @@ Public Class ETABSHandlerV16
         Dim mNoOfPoints As Integer
         Dim mAllNodes() As String
 
-        xAppViewer.Logger.WriteLog("Extracting joints...", eLogType.Info, True, True)
+        xAppViewer.Logger.WriteLog(xMessages.ExtractingPoints, eLogType.Info, True, True)
 
         ' With load cases selected, analysis elements (PointElm) are read instead of drawn
         ' objects. This keeps joint names consistent with the AreaElm corner names used in
@@ -488,7 +488,7 @@ Public Class ETABSHandlerV16
         End If
 
 
-        xAppViewer.Logger.WriteLog(String.Format("{0}={1}", "Total joints", mNoOfPoints.ToString), eLogType.Info, True, False)
+        xAppViewer.Logger.WriteLog(String.Format("{0}={1}", xMessages.TotalPoints, mNoOfPoints.ToString), eLogType.Info, True, False)
         myModelStats.NoOfPoints = mNoOfPoints
 
         For mCtr As Integer = 0 To mNoOfPoints - 1
@@ -555,7 +555,7 @@ Public Class ETABSHandlerV16
         Dim CardinalPoint() As Integer
         Dim mCoordSystem As String = "Global"
 
-        xAppViewer.Logger.WriteLog("Extracting frames...", eLogType.Info, True, True)
+        xAppViewer.Logger.WriteLog(xMessages.ExtractingFrames, eLogType.Info, True, True)
 
         Try
             ' Cleared first so that a repeated call does not duplicate frames.
@@ -628,7 +628,7 @@ Public Class ETABSHandlerV16
                     End If
                 Next
             Else
-                tMsg.AddMessage("Could not extract frames related data. Please try again later.", eMessageType.CricalError)
+                tMsg.AddMessage(xMessages.FailedExtractingFrames, eMessageType.CricalError)
             End If
 
         Catch ex2 As cCancelProcessException
@@ -639,7 +639,7 @@ Public Class ETABSHandlerV16
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
             ' Any other exception becomes a critical error, which stops the remaining geometry
             ' steps.
-            tMsg.AddMessage($"{"Could not extract frames related data. Please try again later."}. {ex.Message}", eMessageType.CricalError)
+            tMsg.AddMessage($"{xMessages.FailedExtractingFrames}. {ex.Message}", eMessageType.CricalError)
         End Try
     End Sub
     ''' <summary>
@@ -661,7 +661,7 @@ Public Class ETABSHandlerV16
         Dim mSlabType As ETABS2016.eSlabType
         Dim mMyType As Integer = 0
 
-        xAppViewer.Logger.WriteLog("Extracting shells...", eLogType.Info, True, True)
+        xAppViewer.Logger.WriteLog(xMessages.ExtractingAreaObject, eLogType.Info, True, True)
 
         myModal.PropAreas = New List(Of cPropArea)
 
@@ -704,8 +704,8 @@ Public Class ETABSHandlerV16
             End If
             myModelStats.NoOfAreaObjects = mNoOfAreaObjects
 
-            xAppViewer.Logger.WriteLog(String.Format("{0}={1}", "Total Shells", mNoOfAreaObjects.ToString), eLogType.Info, True, False)
-            xAppViewer.Logger.WriteLog("Extracting shells...", eLogType.Info, True, True)
+            xAppViewer.Logger.WriteLog(String.Format("{0}={1}", xMessages.TotalAreasObjects, mNoOfAreaObjects.ToString), eLogType.Info, True, False)
+            xAppViewer.Logger.WriteLog(xMessages.ExtractingAreaObject, eLogType.Info, True, True)
 
             For mCtr As Integer = 0 To mNoOfAreaObjects - 1
                 xAppViewer.Logger.WriteLog(String.Format("{0} out of {1} shells extracted.", mCtr.ToString, mNoOfAreaObjects.ToString), eLogType.Info, True, False)
@@ -764,7 +764,7 @@ Public Class ETABSHandlerV16
                 End If
             Next
         Else
-            tMsg.AddMessage("Could not extract shells. Please try again later.", eMessageType.Warning)
+            tMsg.AddMessage(xMessages.FailedExtractingArea, eMessageType.Warning)
         End If
 
     End Sub
@@ -912,7 +912,7 @@ Public Class ETABSHandlerV16
     ''' Fills FrameStories from each story's frame list. Must run after ExtractStories.
     ''' </summary>
     Private Sub PopulateStoryInfoForFrames()
-        xAppViewer.Logger.WriteLog("Populating story information.", eLogType.Info, True, False)
+        xAppViewer.Logger.WriteLog(xMessages.PopulatingStories, eLogType.Info, True, False)
         For mStoryCount As Integer = 0 To myModal.Stories.Count - 1
             Dim FrameCount As Integer = 0
             Dim mArrFrames(0) As String
@@ -930,7 +930,7 @@ Public Class ETABSHandlerV16
                 Next
             Else
                 ' A failure on any story is critical and leaves the later stories unmapped.
-                tMsg.AddMessage("Could not extract story data. Please try again later.", eMessageType.CricalError)
+                tMsg.AddMessage(xMessages.FailedExtractingStoryData, eMessageType.CricalError)
                 Exit Sub
             End If
 
@@ -1526,7 +1526,7 @@ Public Class ETABSHandlerV16
             System.Windows.Forms.Application.DoEvents()
 
             If (Not (SapModel Is Nothing)) Then
-                xAppViewer.Logger.WriteLog(String.Format("Starting results extraction..."), eLogType.Info, True)
+                xAppViewer.Logger.WriteLog(String.Format(xMessages.StartResultExtraction), eLogType.Info, True)
 
                 ' Output selection is reset, and again before each case, so each call returns
                 ' results for one case or combo only.
@@ -1589,7 +1589,7 @@ Public Class ETABSHandlerV16
                         End If
 
                         If (LCaseDet.LoadCombo Or ltype = ETABS2016.eLoadCaseType.LinearStatic Or ltype = ETABS2016.eLoadCaseType.Modal) Then
-                            xAppViewer.Logger.WriteLog($"{"Extracting results for load case"} {mLoadCase}...", eLogType.Info, True)
+                            xAppViewer.Logger.WriteLog($"{xMessages.ExtractResultForLoadCase} {mLoadCase}...", eLogType.Info, True)
 
                             Try
                                 ' Modal cases have no frame force files. They get per-mode
@@ -1636,12 +1636,12 @@ Public Class ETABSHandlerV16
                 BLogic.SaveLoadCases(InParam.UserId, InParam.ModelId, allLoadCases)
             End If
 
-            xAppViewer.Logger.WriteLog($"{"Model results extraction completed."}", eLogType.Info, True)
+            xAppViewer.Logger.WriteLog(xMessages.ResultExtractionCompleted, eLogType.Info, True)
             Exit Sub
         Catch ex As Exception
             ' Logged as fatal and rethrown. StartDataExtraction turns this into a warning.
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-            xAppViewer.Logger.WriteLog($"{"Could not extract results for model. Please try again later."} {ex.Message}", eLogType.Fatal, True)
+            xAppViewer.Logger.WriteLog($"{xMessages.FailedExtractingResults} {ex.Message}", eLogType.Fatal, True)
             Throw ex
         End Try
     End Sub
@@ -1719,7 +1719,7 @@ Public Class ETABSHandlerV16
                 End If
             Catch ex As Exception
                 xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-                tMsg.AddMessage("Error occurred while initializing options. Please try again later.", eMessageType.Warning)
+                tMsg.AddMessage(xMessages.OptionsError, eMessageType.Warning)
                 GetUploadSetting = False
             End Try
         Else

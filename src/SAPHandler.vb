@@ -81,19 +81,19 @@ Public Class SAPHandler : Implements IOAPIHandler
                 '--------------------initialize model---------------------------
                 Status = SapModel.InitializeNewModel()   '- must be first command issued -
                 If Status = 1 Then
-                    xAppViewer.WriteLog("Could not initialize the new model. Please try again later.")
-                    tMsg.AddMessage("Could not initialize the new model. Please try again later.", eMessageType.CricalError)
+                    xAppViewer.WriteLog(xMessages.FailedToInitializeModel)
+                    tMsg.AddMessage(xMessages.FailedToInitializeModel, eMessageType.CricalError)
                     Return tMsg
                 End If
                 '-------------------Open the model------------------------------------
-                xAppViewer.Logger.WriteLog("Opening the model...", eLogType.Info, True, True)
+                xAppViewer.Logger.WriteLog(xMessages.OpenModel, eLogType.Info, True, True)
 
                 Status = SapModel.File.OpenFile(mySAPModelPath)
                 If Status <> 1 Then
                 Else
 
-                    xAppViewer.WriteLog("Could not open the model. Please try again later.")
-                    tMsg.AddMessage("Could not open the model. Please try again later.", eMessageType.CricalError)
+                    xAppViewer.WriteLog(xMessages.FailedToOpenModel)
+                    tMsg.AddMessage(xMessages.FailedToOpenModel, eMessageType.CricalError)
                     Return tMsg
                 End If
             Else
@@ -124,7 +124,7 @@ Public Class SAPHandler : Implements IOAPIHandler
             xAppViewer.Logger.WriteLog(String.Empty, eLogType.Info, True, False)
             If GetUploadSetting() Then
                 '=========================== Geometry Extraction ============================
-                xAppViewer.Logger.WriteLog("Starting data extraction...", eLogType.Info, True, False)
+                xAppViewer.Logger.WriteLog(xMessages.StartingDataExtraction, eLogType.Info, True, False)
                 System.Windows.Forms.Application.DoEvents()
 
                 xAppViewer.ProgressBar = New fProgressControl
@@ -150,7 +150,7 @@ Public Class SAPHandler : Implements IOAPIHandler
                         xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
                         ' A results failure keeps the extracted geometry and only downgrades
                         ' the outcome to a warning.
-                        tMsg.AddMessage("Could not extract results. Results will be not be uploaded to the cloud.", eMessageType.Warning)
+                        tMsg.AddMessage(xMessages.ResultNotUploaded, eMessageType.Warning)
                         If TypeOf (ex) Is OutOfMemoryException Then
                             GC.Collect()
                         End If
@@ -161,13 +161,13 @@ Public Class SAPHandler : Implements IOAPIHandler
 
             Else
                 ' Reached when the options dialog was not confirmed or failed to open.
-                tMsg.AddMessage("User terminated the process.", eMessageType.UserActionCrical)
+                tMsg.AddMessage(xMessages.UserCanceled, eMessageType.UserActionCrical)
                 Return tMsg
             End If
 
         Catch ex As cCancelProcessException
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-            tMsg.AddMessage("User terminated the process.", eMessageType.CricalError)
+            tMsg.AddMessage(xMessages.UserCanceled, eMessageType.CricalError)
             ' Rethrown so the caller sees the cancellation. The Finally block still closes the
             ' progress form and SAP2000.
             Throw ex
@@ -179,7 +179,7 @@ Public Class SAPHandler : Implements IOAPIHandler
             Throw ex
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-            tMsg.AddMessage("Error occurred while processing the model. Please try again later.", eMessageType.CricalError)
+            tMsg.AddMessage(xMessages.ErrorWhileProcessing, eMessageType.CricalError)
             xAppViewer.ProgressBar?.Close()
             Throw ex
         Finally
@@ -210,7 +210,7 @@ Public Class SAPHandler : Implements IOAPIHandler
             '================= Grid Systems
             Dim myGridSysCount As Integer = 0
             Dim myGridSysNames() As String = Nothing
-            xAppViewer.Logger.WriteLog("Extracting model geometry...", eLogType.Info, True, True)
+            xAppViewer.Logger.WriteLog(xMessages.ExtractingGeometry, eLogType.Info, True, True)
             Try
                 If xAppViewer.UploadOptions.Grids Then
                     xAppViewer.ProgressBar.Add(eGeometry.GRIDS)
@@ -343,12 +343,12 @@ Public Class SAPHandler : Implements IOAPIHandler
                             End If
                         Next
                     Else
-                        tMsg.AddMessage("Could not extract grid system.", eMessageType.Warning)
+                        tMsg.AddMessage(xMessages.FailedToExtractGrid, eMessageType.Warning)
                     End If
                 End If
             Catch ex As Exception
                 xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-                tMsg.AddMessage("Could not extract grid system.", eMessageType.Warning)
+                tMsg.AddMessage(xMessages.FailedToExtractGrid, eMessageType.Warning)
             End Try
             '=============== Extract Material Data
             ExtractMaterial()
@@ -389,8 +389,8 @@ Public Class SAPHandler : Implements IOAPIHandler
                 xAppViewer.ProgressBar.Remove(eGeometry.Solids, eMessageType.OK)
             End If
 
-            xAppViewer.Logger.WriteLog("Model extraction completed.", eLogType.Info, True, True)
-            xAppViewer.Logger.WriteLog("Saving model geometry...", eLogType.Info, True, False)
+            xAppViewer.Logger.WriteLog(xMessages.ModelExtractionComplete, eLogType.Info, True, True)
+            xAppViewer.Logger.WriteLog(xMessages.SavingModelGeometry, eLogType.Info, True, False)
             ' Saved under the upload model name, the same key the results use.
             BLogic.SaveETABSModel(InParam.UserId, xAppViewer.UploadOptions.ModelName, myModal)
 
@@ -413,10 +413,10 @@ Public Class SAPHandler : Implements IOAPIHandler
         Dim myPointCount As Integer = 0
         Dim myPointNames() As String = Nothing
 
-        xAppViewer.Logger.WriteLog("Extracting joints...", eLogType.Info, True, True)
+        xAppViewer.Logger.WriteLog(xMessages.ExtractingPoints, eLogType.Info, True, True)
 
         If SapModel.PointObj.GetNameList(myPointCount, myPointNames) = 0 Then
-            xAppViewer.Logger.WriteLog($"{"Total joints"}={myPointCount}", eLogType.Info, True, False)
+            xAppViewer.Logger.WriteLog($"{xMessages.TotalPoints}={myPointCount}", eLogType.Info, True, False)
 
             For Ind As Integer = 0 To myPointCount - 1
                 ' Logged before each joint, so the count shown is the number already done.
@@ -450,7 +450,7 @@ Public Class SAPHandler : Implements IOAPIHandler
             Next
 
         Else
-            tMsg.AddMessage("Could not extract joints. Please try again later.", eMessageType.CricalError)
+            tMsg.AddMessage(xMessages.FailedToExtractPoints, eMessageType.CricalError)
         End If
 
 
@@ -479,7 +479,7 @@ Public Class SAPHandler : Implements IOAPIHandler
         Dim Advanced As Boolean = False
         Try
 
-            xAppViewer.Logger.WriteLog("Extracting frames...", eLogType.Info, True, True)
+            xAppViewer.Logger.WriteLog(xMessages.ExtractingFrames, eLogType.Info, True, True)
 
             SapModel.FrameObj.GetNameList(myFrameCount, myFrames)
             For Ind As Integer = 0 To myFrameCount - 1
@@ -532,7 +532,7 @@ Public Class SAPHandler : Implements IOAPIHandler
             Throw ex1
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-            tMsg.AddMessage($"{"Could not extract frames related data. Please try again later."} {ex.Message}", eMessageType.CricalError)
+            tMsg.AddMessage($"{xMessages.FailedExtractingFrames} {ex.Message}", eMessageType.CricalError)
         End Try
     End Sub
 
@@ -551,10 +551,10 @@ Public Class SAPHandler : Implements IOAPIHandler
 
         myModal.PropAreas = New List(Of cPropArea)
         If SapModel.PropArea.GetNameList(myNumberNames, myAreaNames, Units) = 0 Then
-            xAppViewer.Logger.WriteLog("Extracting shells...", eLogType.Info, True, True)
-            xAppViewer.Logger.WriteLog($"{"Total Shells"}={myNumberNames}", eLogType.Info, True, False)
+            xAppViewer.Logger.WriteLog(xMessages.ExtractingAreaObject, eLogType.Info, True, True)
+            xAppViewer.Logger.WriteLog($"{xMessages.TotalAreasObjects}={myNumberNames}", eLogType.Info, True, False)
 
-            xAppViewer.Logger.WriteLog("Extracting shells...", eLogType.Info, True, True)
+            xAppViewer.Logger.WriteLog(xMessages.ExtractingAreaObject, eLogType.Info, True, True)
 
             For i As Integer = 0 To myNumberNames - 1
                 Dim myObj As New cPropArea
@@ -615,7 +615,7 @@ Public Class SAPHandler : Implements IOAPIHandler
             myModal.Slabs = New List(Of cSlab)
             ' myNumberNames and myAreaNames are reused here for the area objects.
             If SapModel.AreaObj.GetNameList(myNumberNames, myAreaNames) = 0 Then
-                xAppViewer.Logger.WriteLog($"{"Total Shells"}={myNumberNames}", eLogType.Info, True, False)
+                xAppViewer.Logger.WriteLog($"{xMessages.TotalAreasObjects}={myNumberNames}", eLogType.Info, True, False)
                 '================= Quad Element of the Shell
                 For ind As Integer = 0 To myNumberNames - 1
                     _Logger.WriteLog(String.Format("{0} out of {1} shells extracted.", ind, myNumberNames), eLogType.Info, True, False)
@@ -646,11 +646,11 @@ Public Class SAPHandler : Implements IOAPIHandler
 
                 Next
             Else
-                tMsg.AddMessage("Could not extract shells. Please try again later.", eMessageType.Warning)
+                tMsg.AddMessage(xMessages.FailedExtractingArea, eMessageType.Warning)
             End If
 
         Else
-            tMsg.AddMessage("Could not extract shells. Please try again later.", eMessageType.Warning)
+            tMsg.AddMessage(xMessages.FailedExtractingArea, eMessageType.Warning)
         End If
     End Sub
 
@@ -668,10 +668,10 @@ Public Class SAPHandler : Implements IOAPIHandler
 
             xAppViewer.ProgressBar.Add(eGeometry.Solids)
 
-            xAppViewer.Logger.WriteLog("Extracting Solids...", eLogType.Info, True, True)
-            xAppViewer.Logger.WriteLog($"{"Total Solids"}={myNumberNames}", eLogType.Info, True, False)
+            xAppViewer.Logger.WriteLog(xMessages.ExtractingSolids, eLogType.Info, True, True)
+            xAppViewer.Logger.WriteLog($"{xMessages.TotalSolids}={myNumberNames}", eLogType.Info, True, False)
 
-            xAppViewer.Logger.WriteLog("Extracting Solids...", eLogType.Info, True, True)
+            xAppViewer.Logger.WriteLog(xMessages.ExtractingSolids, eLogType.Info, True, True)
 
             For ind As Integer = 0 To myNumberNames - 1
                 _Logger.WriteLog(String.Format("{0} out of {1} solids extracted.", ind, myNumberNames), eLogType.Info, True, False)
@@ -1184,7 +1184,7 @@ Public Class SAPHandler : Implements IOAPIHandler
 
             If Not SapModel Is Nothing Then
 
-                _Logger.WriteLog($"Starting results extraction...", eLogType.Info, True, False)
+                _Logger.WriteLog(xMessages.StartResultExtraction, eLogType.Info, True, False)
 
                 '======================== Reset Selected Result Cases
                 SapModel.Results.Setup.DeselectAllCasesAndCombosForOutput()
@@ -1239,7 +1239,7 @@ Public Class SAPHandler : Implements IOAPIHandler
 
                     If myLoadCaseType = eLoadCaseType.LinearStatic Or myLoadCaseType = eLoadCaseType.Modal Then
 
-                        _Logger.WriteLog($"{"Extracting results for load case"} {myLoadCaseName}...", eLogType.Info, True, False)
+                        _Logger.WriteLog($"{xMessages.ExtractResultForLoadCase} {myLoadCaseName}...", eLogType.Info, True, False)
 
                         Try
                             ' Modal cases produce mode shapes only, never frame forces.
@@ -1283,11 +1283,11 @@ Public Class SAPHandler : Implements IOAPIHandler
                 Call BLogic.SaveLoadCases(InParam.UserId, InParam.ModelId, myLoadCases)
             End If
 
-            xAppViewer.Logger.WriteLog("Model results extraction completed.", eLogType.Info, True, False)
+            xAppViewer.Logger.WriteLog(xMessages.ResultExtractionCompleted, eLogType.Info, True, False)
 
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-            xAppViewer.Logger.WriteLog("Could not extract results for model. Please try again later." & "||" & ex.Message, eLogType.Fatal, True, False)
+            xAppViewer.Logger.WriteLog(xMessages.FailedExtractingResults & "||" & ex.Message, eLogType.Fatal, True, False)
             ' Rethrown so that StartDataExtraction reports a results warning while keeping the
             ' saved geometry.
             Throw ex
@@ -1575,7 +1575,7 @@ Public Class SAPHandler : Implements IOAPIHandler
 
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-            tMsg.AddMessage("Error occurred while initializing options. Please try again later.", eMessageType.Warning)
+            tMsg.AddMessage(xMessages.OptionsError, eMessageType.Warning)
             Return False
         End Try
     End Function

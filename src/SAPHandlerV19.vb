@@ -73,16 +73,16 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
                 ' Must be the first call on a new model.
                 Status = SapModel.InitializeNewModel()
                 If Status = 1 Then
-                    xAppViewer.WriteLog("Could not initialize the new model. Please try again later.")
-                    tMsg.AddMessage("Could not initialize the new model. Please try again later.", eMessageType.CricalError)
+                    xAppViewer.WriteLog(xMessages.FailedToInitializeModel)
+                    tMsg.AddMessage(xMessages.FailedToInitializeModel, eMessageType.CricalError)
                     Return tMsg
                 End If
 
-                xAppViewer.Logger.WriteLog("Opening the model...", eLogType.Info, True, True)
+                xAppViewer.Logger.WriteLog(xMessages.OpenModel, eLogType.Info, True, True)
                 Status = SapModel.File.OpenFile(mySAPModelPath)
                 If Status = 1 Then
-                    xAppViewer.WriteLog("Could not open the model. Please try again later.")
-                    tMsg.AddMessage("Could not open the model. Please try again later.", eMessageType.CricalError)
+                    xAppViewer.WriteLog(xMessages.FailedToOpenModel)
+                    tMsg.AddMessage(xMessages.FailedToOpenModel, eMessageType.CricalError)
                     Return tMsg
                 End If
             Else
@@ -110,7 +110,7 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
 
             xAppViewer.Logger.WriteLog(String.Empty, eLogType.Info, True, False)
             If GetUploadSetting() Then
-                xAppViewer.Logger.WriteLog("Starting data extraction...", eLogType.Info, True, False)
+                xAppViewer.Logger.WriteLog(xMessages.StartingDataExtraction, eLogType.Info, True, False)
                 ' Lets the log text paint before the progress form opens.
                 Application.DoEvents()
 
@@ -135,7 +135,7 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
                         xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
                         ' A results failure keeps the geometry and only downgrades the outcome to
                         ' a warning.
-                        tMsg.AddMessage("Could not extract results. Results will be not be uploaded to the cloud.", eMessageType.Warning)
+                        tMsg.AddMessage(xMessages.ResultNotUploaded, eMessageType.Warning)
                         If TypeOf ex Is OutOfMemoryException Then
                             GC.Collect()
                         End If
@@ -145,13 +145,13 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
                 xAppViewer.SaveImageFile(inThreadParam.UserId, xAppViewer.UploadOptions.ModelName, mySAPModelPath)
             Else
                 ' The options dialog was not confirmed or failed to open.
-                tMsg.AddMessage("User terminated the process.", eMessageType.UserActionCrical)
+                tMsg.AddMessage(xMessages.UserCanceled, eMessageType.UserActionCrical)
                 Return tMsg
             End If
 
         Catch ex As cCancelProcessException
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-            tMsg.AddMessage("User terminated the process.", eMessageType.CricalError)
+            tMsg.AddMessage(xMessages.UserCanceled, eMessageType.CricalError)
             Throw ex
         Catch ex As RemotingException
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
@@ -160,7 +160,7 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
             Throw ex
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-            tMsg.AddMessage("Error occurred while processing the model. Please try again later.", eMessageType.CricalError)
+            tMsg.AddMessage(xMessages.ErrorWhileProcessing, eMessageType.CricalError)
             Throw ex
         Finally
             If xAppViewer.ProgressBar IsNot Nothing Then
@@ -185,7 +185,7 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
     ''' </summary>
     Private Sub ExtractSAPModel(ByVal InParam As cLaunchParam)
         Try
-            xAppViewer.Logger.WriteLog("Extracting model geometry...", eLogType.Info, True, True)
+            xAppViewer.Logger.WriteLog(xMessages.ExtractingGeometry, eLogType.Info, True, True)
             Try
                 If xAppViewer.UploadOptions.Grids Then
                     xAppViewer.ProgressBar.Add(eGeometry.GRIDS)
@@ -193,7 +193,7 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
                 End If
             Catch ex As Exception
                 xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-                tMsg.AddMessage("Could not extract grid system.", eMessageType.Warning)
+                tMsg.AddMessage(xMessages.FailedToExtractGrid, eMessageType.Warning)
             End Try
 
             ExtractMaterial()
@@ -220,8 +220,8 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
                 xAppViewer.ProgressBar.Remove(eGeometry.Solids, eMessageType.OK)
             End If
 
-            xAppViewer.Logger.WriteLog("Model extraction completed.", eLogType.Info, True, True)
-            xAppViewer.Logger.WriteLog("Saving model geometry...", eLogType.Info, True, False)
+            xAppViewer.Logger.WriteLog(xMessages.ModelExtractionComplete, eLogType.Info, True, True)
+            xAppViewer.Logger.WriteLog(xMessages.SavingModelGeometry, eLogType.Info, True, False)
             ' Saved under the upload model name, the same key the results use.
             BLogic.SaveETABSModel(InParam.UserId, xAppViewer.UploadOptions.ModelName, myModal)
 
@@ -245,7 +245,7 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
         Dim myGridSysNames() As String = Nothing
 
         If SapModel.CoordSys.GetNameList(myGridSysCount, myGridSysNames) <> 0 Then
-            tMsg.AddMessage("Could not extract grid system.", eMessageType.Warning)
+            tMsg.AddMessage(xMessages.FailedToExtractGrid, eMessageType.Warning)
             Exit Sub
         End If
 
@@ -313,14 +313,14 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
         Dim myPointCount As Integer = 0
         Dim myPointNames() As String = Nothing
 
-        xAppViewer.Logger.WriteLog("Extracting joints...", eLogType.Info, True, True)
+        xAppViewer.Logger.WriteLog(xMessages.ExtractingPoints, eLogType.Info, True, True)
 
         If SapModel.PointObj.GetNameList(myPointCount, myPointNames) <> 0 Then
-            tMsg.AddMessage("Could not extract joints. Please try again later.", eMessageType.CricalError)
+            tMsg.AddMessage(xMessages.FailedToExtractPoints, eMessageType.CricalError)
             Exit Sub
         End If
 
-        xAppViewer.Logger.WriteLog($"{"Total joints"}={myPointCount}", eLogType.Info, True, False)
+        xAppViewer.Logger.WriteLog($"{xMessages.TotalPoints}={myPointCount}", eLogType.Info, True, False)
         For Ind As Integer = 0 To myPointCount - 1
             xAppViewer.Logger.WriteLog(String.Format("{0} out of {1} joints extracted.", Ind, myPointCount), eLogType.Info, True, False)
             Dim myRestraintVal() As Boolean = Nothing
@@ -357,7 +357,7 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
         Dim myFrames() As String = Nothing
 
         Try
-            xAppViewer.Logger.WriteLog("Extracting frames...", eLogType.Info, True, True)
+            xAppViewer.Logger.WriteLog(xMessages.ExtractingFrames, eLogType.Info, True, True)
 
             SapModel.FrameObj.GetNameList(myFrameCount, myFrames)
             For Ind As Integer = 0 To myFrameCount - 1
@@ -409,7 +409,7 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
             Throw ex1
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-            tMsg.AddMessage($"{"Could not extract frames related data. Please try again later."} {ex.Message}", eMessageType.CricalError)
+            tMsg.AddMessage($"{xMessages.FailedExtractingFrames} {ex.Message}", eMessageType.CricalError)
         End Try
     End Sub
 
@@ -423,11 +423,11 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
 
         myModal.PropAreas = New List(Of cPropArea)
         If SapModel.PropArea.GetNameList(myNumberNames, myAreaNames) <> 0 Then
-            tMsg.AddMessage("Could not extract shells. Please try again later.", eMessageType.Warning)
+            tMsg.AddMessage(xMessages.FailedExtractingArea, eMessageType.Warning)
             Exit Sub
         End If
 
-        xAppViewer.Logger.WriteLog("Extracting shells...", eLogType.Info, True, True)
+        xAppViewer.Logger.WriteLog(xMessages.ExtractingAreaObject, eLogType.Info, True, True)
         For i As Integer = 0 To myNumberNames - 1
             Dim myObj As New cPropArea
             Dim myAreaTyp As Integer = -1
@@ -489,11 +489,11 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
 
         myModal.Slabs = New List(Of cSlab)
         If SapModel.AreaObj.GetNameList(myNumberNames, myAreaNames) <> 0 Then
-            tMsg.AddMessage("Could not extract shells. Please try again later.", eMessageType.Warning)
+            tMsg.AddMessage(xMessages.FailedExtractingArea, eMessageType.Warning)
             Exit Sub
         End If
 
-        xAppViewer.Logger.WriteLog($"{"Total Shells"}={myNumberNames}", eLogType.Info, True, False)
+        xAppViewer.Logger.WriteLog($"{xMessages.TotalAreasObjects}={myNumberNames}", eLogType.Info, True, False)
         For ind As Integer = 0 To myNumberNames - 1
             xAppViewer.Logger.WriteLog(String.Format("{0} out of {1} shells extracted.", ind, myNumberNames), eLogType.Info, True, False)
             Dim myPointCount As Integer = 0
@@ -531,8 +531,8 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
 
         If SapModel.SolidObj.GetNameList(myNumberNames, mySolidNames) = 0 AndAlso myNumberNames > 0 Then
             xAppViewer.ProgressBar.Add(eGeometry.Solids)
-            xAppViewer.Logger.WriteLog("Extracting Solids...", eLogType.Info, True, True)
-            xAppViewer.Logger.WriteLog($"{"Total Solids"}={myNumberNames}", eLogType.Info, True, False)
+            xAppViewer.Logger.WriteLog(xMessages.ExtractingSolids, eLogType.Info, True, True)
+            xAppViewer.Logger.WriteLog($"{xMessages.TotalSolids}={myNumberNames}", eLogType.Info, True, False)
 
             For ind As Integer = 0 To myNumberNames - 1
                 xAppViewer.Logger.WriteLog(String.Format("{0} out of {1} solids extracted.", ind, myNumberNames), eLogType.Info, True, False)
@@ -666,7 +666,7 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
         Try
             Application.DoEvents()
             If SapModel IsNot Nothing Then
-                xAppViewer.Logger.WriteLog($"Starting results extraction...", eLogType.Info, True, False)
+                xAppViewer.Logger.WriteLog(xMessages.StartResultExtraction, eLogType.Info, True, False)
                 SapModel.Results.Setup.DeselectAllCasesAndCombosForOutput()
 
                 Dim myLoadCases As New List(Of cLoadCase)
@@ -697,7 +697,7 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
 
                     If myLoadCaseType <> eLoadCaseType.LinearStatic And myLoadCaseType <> eLoadCaseType.Modal Then Continue For
 
-                    xAppViewer.Logger.WriteLog($"{"Extracting results for load case"} {myLoadCaseName}...", eLogType.Info, True, False)
+                    xAppViewer.Logger.WriteLog($"{xMessages.ExtractResultForLoadCase} {myLoadCaseName}...", eLogType.Info, True, False)
                     Try
                         ' Modal cases produce mode shapes only, never frame forces.
                         If xAppViewer.UploadOptions.FrameForces AndAlso myLoadCaseType <> eLoadCaseType.Modal Then
@@ -732,10 +732,10 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
                 BLogic.SaveLoadCases(InParam.UserId, InParam.ModelId, myLoadCases)
             End If
 
-            xAppViewer.Logger.WriteLog("Model results extraction completed.", eLogType.Info, True, False)
+            xAppViewer.Logger.WriteLog(xMessages.ResultExtractionCompleted, eLogType.Info, True, False)
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-            xAppViewer.Logger.WriteLog("Could not extract results for model. Please try again later." & "||" & ex.Message, eLogType.Fatal, True, False)
+            xAppViewer.Logger.WriteLog(xMessages.FailedExtractingResults & "||" & ex.Message, eLogType.Fatal, True, False)
             Throw ex
         End Try
     End Sub
@@ -928,7 +928,7 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
             Return frmUploadOptions.ShowDialog = DialogResult.OK
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-            tMsg.AddMessage("Error occurred while initializing options. Please try again later.", eMessageType.Warning)
+            tMsg.AddMessage(xMessages.OptionsError, eMessageType.Warning)
             Return False
         End Try
     End Function

@@ -34,40 +34,40 @@ Public Class cStatusLog
         Dim ret As New cImportMessage
         ' Six slots, indexes 0 to 5. Every eMessageType value counted must fall in that range, or
         ' the increment throws.
-        Dim tempArray(5) As Integer
+        Dim countByType(5) As Integer
 
         For i As Integer = 0 To Messeges.Count - 1
-            tempArray(Messeges(i).MsgType) += 1
+            countByType(Messeges(i).MsgType) += 1
         Next
         ' Priority is critical error, then warning, then user termination, then OK. For example, 1
         ' critical error and 3 warnings yields only the critical message.
-        If tempArray(eMessageType.CricalError) > 0 Then
+        If countByType(eMessageType.CricalError) > 0 Then
 
             Select Case xAppViewer.AppType
                 Case eApp.ETABS
-                    ret.Message = "Could not extract data." & vbNewLine & "Please contact ZenleLix. You may send the ETABS model and the log files to ZenleLix in identifying the problem."
+                    ret.Message = xMessages.FailedToExtractData & vbNewLine & xMessages.ContactZenleLixETABS
                 Case eApp.SAP2000
-                    ret.Message = "Could not extract data." & vbNewLine & "Please contact ZenleLix. You may send the SAP2000 model and the log files to ZenleLix in identifying the problem."
+                    ret.Message = xMessages.FailedToExtractData & vbNewLine & xMessages.ContactZenleLixSAP2000
                 Case Else
-                    ret.Message = "Could not extract data."
+                    ret.Message = xMessages.FailedToExtractData
             End Select
 
 
             ret.MsgType = eMessageType.CricalError
-        ElseIf tempArray(eMessageType.Warning) > 0 Then
+        ElseIf countByType(eMessageType.Warning) > 0 Then
             ' For example, 1 gives "1 warning." and 3 gives "3 warnings."
-            If tempArray(eMessageType.Warning) > 1 Then
-                ret.Message = "Process completed, with " & tempArray(eMessageType.Warning) & " warnings."
+            If countByType(eMessageType.Warning) > 1 Then
+                ret.Message = "Process completed, with " & countByType(eMessageType.Warning) & " warnings."
             Else
-                ret.Message = "Process completed, with " & tempArray(eMessageType.Warning) & " warning."
+                ret.Message = "Process completed, with " & countByType(eMessageType.Warning) & " warning."
 
             End If
             ret.MsgType = eMessageType.Warning
-        ElseIf tempArray(eMessageType.UserActionCrical) > 0 Then
-            ret.Message = "User terminated the process. "
+        ElseIf countByType(eMessageType.UserActionCrical) > 0 Then
+            ret.Message = xMessages.UserTerminatedProcess
             ret.MsgType = eMessageType.UserActionCrical
         Else
-            ret.Message = "Process completed."
+            ret.Message = xMessages.ProcessCompleted
             ret.MsgType = eMessageType.OK
         End If
         Return ret

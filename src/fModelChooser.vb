@@ -120,7 +120,7 @@ Public Class fModelChooser
             Dim currentAccount As Dropbox.Api.Users.Account = client.Users.EndGetCurrentAccount(userResult)
             Dim name = currentAccount.AccountId
             xAppViewer.SelectedCloud = eCloudStorage.Dropbox
-            UpdateStaus("Connected to Dropbox.", False)
+            UpdateStaus(xMessages.ConnectedDropBox, False)
             UpdateDropboxList()
         Catch ex As AuthException
             UpdateStaus("", False)
@@ -136,7 +136,7 @@ Public Class fModelChooser
             If ex.InnerException IsNot Nothing AndAlso ex.InnerException.GetType() = GetType(AuthException) Then
                 cCommon.ShowMessage("Invalid Dropbox credentials. Visit ZenleLix Cloud (https://cloud.vendor.example/) and reconfigure your Dropbox account to continue. Application will exit now.", xAppViewer.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Else
-                cCommon.ShowMessage("Error occurred while connecting Dropbox.", xAppViewer.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                cCommon.ShowMessage(xMessages.ErrorConnectingDropBox, xAppViewer.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
             My.Settings.UserName = String.Empty
@@ -197,13 +197,13 @@ Public Class fModelChooser
                 UpdateStaus("", False)
             ElseIf result.StatusCode = 403 AndAlso result.HasValue Then
                 If result.ContainsKey("user_error") Then
-                    cCommon.ShowMessage(String.Format("{0}. {1}", "Error occurred while connecting Dropbox.", result("user_error").ToString()), xAppViewer.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    cCommon.ShowMessage(String.Format("{0}. {1}", xMessages.ErrorConnectingDropBox, result("user_error").ToString()), xAppViewer.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Else
-                    cCommon.ShowMessage("Error occurred while connecting Dropbox.", xAppViewer.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    cCommon.ShowMessage(xMessages.ErrorConnectingDropBox, xAppViewer.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
-                UpdateStaus("Error occurred while connecting Dropbox.", False)
+                UpdateStaus(xMessages.ErrorConnectingDropBox, False)
             ElseIf result.StatusCode = 404 Then
-                UpdateStaus("No model found.", False)
+                UpdateStaus(xMessages.NoModelFound, False)
             End If
         End If
     End Sub
@@ -397,7 +397,7 @@ Public Class fModelChooser
     Public Sub Upload(uploadFiles() As String, serverPath As String)
         If cCommon.CheckInternetAvailability Then
             Dim fSize As Long = 0
-            UpdateStaus("Uploading...", True)
+            UpdateStaus(xMessages.Uploading, True)
             Files = New Dictionary(Of String, String)
             For Each uploadItem In uploadFiles
                 ' Only folders are taken, whatever other attributes they carry. Plain files in
@@ -420,7 +420,7 @@ Public Class fModelChooser
             Dim availabeSpace = dpMan.GetStorageInfo()
             If calSize > availabeSpace Then
                 UpdateStaus(String.Empty, False)
-                cCommon.ShowMessage("Model cannot be uploaded. Your Dropbox is almost full. Please free up some space and try again later.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                cCommon.ShowMessage(xMessages.NotEnoughSpace, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
 
@@ -435,7 +435,7 @@ Public Class fModelChooser
                 UploadFile(kvp.Key, kvp.Value)
             Next
         Else
-            MessageBox.Show("Limited or no connectivity. Please check the internet connection.", xAppViewer.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(xMessages.LimitedConnectivity, xAppViewer.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End If
 
     End Sub
@@ -463,7 +463,7 @@ Public Class fModelChooser
     End Sub
 
     Private Sub DeleteDropboxItem(path As String)
-        UpdateStaus("Deleting the model...", True)
+        UpdateStaus(xMessages.DeletingModel, True)
         Dim dropboxManager As New cDropboxManager()
         AddHandler dropboxManager.ItemDeleted, AddressOf FileOperation_Result
         dropboxManager.DeleteDropboxItem(path, m_Service.CliendToken)
@@ -472,7 +472,7 @@ Public Class fModelChooser
     Private Sub FileOperation_Result(inStatus As Boolean, inMessage As String)
         UpdateStaus(String.Empty, False)
         If inStatus Then
-            UpdateStaus("Model deleted.", False)
+            UpdateStaus(xMessages.ModelDeleted, False)
             ' After a delete succeeds, the list is fetched again from Dropbox.
             UpdateDropboxList()
         Else
@@ -507,7 +507,7 @@ Public Class fModelChooser
         If cCommon.CheckInternetAvailability Then
             StartProcessing()
         Else
-            MessageBox.Show("Limited or no connectivity. Please check the internet connection.", xAppViewer.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(xMessages.LimitedConnectivity, xAppViewer.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End If
     End Sub
 
@@ -519,7 +519,7 @@ Public Class fModelChooser
                         UpdateDropboxList()
                 End Select
             Else
-                MessageBox.Show("Limited or no connectivity. Please check the internet connection.", xAppViewer.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(xMessages.LimitedConnectivity, xAppViewer.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
         Catch ex As Exception
             xAppViewer.HandleException("Error occurred while refreshing view.", ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
@@ -533,14 +533,14 @@ Public Class fModelChooser
                     Case eCloudStorage.Dropbox
                         ' Delete does nothing until a model has been selected in either view.
                         If m_SelectedModel Is Nothing Then Exit Sub
-                        If MessageBox.Show("Are you sure you want to delete this model?", xAppViewer.ApplicationName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
+                        If MessageBox.Show(xMessages.ConfirmDelete, xAppViewer.ApplicationName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                             ' ModelPath is the path_display of the listed folder, so the whole
                             ' model folder is deleted.
                             DeleteDropboxItem(m_SelectedModel.ModelPath)
                         End If
                 End Select
             Else
-                MessageBox.Show("Limited or no connectivity. Please check the internet connection.", xAppViewer.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(xMessages.LimitedConnectivity, xAppViewer.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
         Catch ex As Exception
             xAppViewer.HandleException("Error occurred while deleting model.", ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
@@ -556,13 +556,13 @@ Public Class fModelChooser
             Dim tag As String = tsbChangeView.Tag.ToString()
             If tag = "grid" Then
                 tsbChangeView.Image = My.Resources.Resources.ListView32x32
-                tsbChangeView.ToolTipText = "List view"
+                tsbChangeView.ToolTipText = xMessages.ChangeViewList
                 UpdateViewGrid(xAppViewer.UploadedModels)
                 tsbChangeView.Tag = "list"
                 xAppViewer.SelectedView = eViewType.Grid
             ElseIf tag = "list" Then
                 tsbChangeView.Image = My.Resources.Resources.GridView32x32
-                tsbChangeView.ToolTipText = "Grid view"
+                tsbChangeView.ToolTipText = xMessages.ChangeViewGrid
                 UpdateViewList(xAppViewer.UploadedModels)
                 tsbChangeView.Tag = "grid"
                 xAppViewer.SelectedView = eViewType.List
@@ -657,7 +657,7 @@ Public Class fModelChooser
     End Sub
 
     Private Sub UploadModel()
-        UpdateStaus("Preparing the model...", True)
+        UpdateStaus(xMessages.PreparingModel, True)
         Try
             Select Case xAppViewer.SelectedCloud
                 Case eCloudStorage.Dropbox
@@ -766,11 +766,11 @@ Public Class fModelChooser
         Select Case xAppViewer.SelectedView
             Case eViewType.Grid
                 tsbChangeView.Image = My.Resources.Resources.ListView32x32
-                tsbChangeView.ToolTipText = "List view"
+                tsbChangeView.ToolTipText = xMessages.ChangeViewList
                 UpdateViewGrid(xAppViewer.UploadedModels)
             Case eViewType.List
                 tsbChangeView.Image = My.Resources.Resources.GridView32x32
-                tsbChangeView.ToolTipText = "Grid view"
+                tsbChangeView.ToolTipText = xMessages.ChangeViewGrid
                 UpdateViewList(xAppViewer.UploadedModels)
         End Select
     End Sub

@@ -16,7 +16,7 @@ Public Class fSignInPage
 
         Try
             If Not cCommon.CheckInternetAvailability() Then
-                MessageBox.Show("Limited or no connectivity. Please check the internet connection.", xAppViewer.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Stop)
+                MessageBox.Show(xMessages.LimitedConnectivity, xAppViewer.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Stop)
                 Return
             End If
 
@@ -27,7 +27,7 @@ Public Class fSignInPage
             BackgroundWorker1.RunWorkerAsync()
 
         Catch ex As Exception
-            xAppViewer.HandleException("Error occurred while authenticating.", ex, eExceptionActions.ShowMessageAndLog, eExceptionLevels.Serious, Nothing, False)
+            xAppViewer.HandleException(xMessages.ErroOccurredDuringAuthentication, ex, eExceptionActions.ShowMessageAndLog, eExceptionLevels.Serious, Nothing, False)
         End Try
 
 
@@ -43,11 +43,11 @@ Public Class fSignInPage
         ErrorProvider1.SetError(txtPassword, "")
 
         If String.IsNullOrEmpty(txtUserName.Text) Then
-            ErrorProvider1.SetError(txtUserName, "Please enter your user name.")
+            ErrorProvider1.SetError(txtUserName, xMessages.UserNameMissing)
 
             ret = False
         ElseIf String.IsNullOrEmpty(txtPassword.Text) Then
-            ErrorProvider1.SetError(txtPassword, "Please enter your password.")
+            ErrorProvider1.SetError(txtPassword, xMessages.PasswordMissing)
 
             ret = False
         End If
@@ -86,7 +86,7 @@ Public Class fSignInPage
             End If
 
         Catch ex As Exception
-            xAppViewer.HandleException("Failed to log in.", ex, eExceptionActions.ShowMessageAndLog, eExceptionLevels.Serious, "", False)
+            xAppViewer.HandleException(xMessages.FailedToLogin, ex, eExceptionActions.ShowMessageAndLog, eExceptionLevels.Serious, "", False)
         Finally
             txtUserName.Enabled = True
             txtPassword.Enabled = True

@@ -27,7 +27,7 @@ Public Class fUploadOptions
                 If Item IsNot Nothing Then
                     ' Answering No leaves the dialog open with nothing collected, so the user can
                     ' enter another name. On Yes the data is collected once the old model is deleted.
-                    If MessageBox.Show("A model with this name already exists. Do you want to overwrite it?", xAppViewer.ApplicationName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes Then
+                    If MessageBox.Show(xMessages.ModelAlreadyExist, xAppViewer.ApplicationName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes Then
                         Try
 
                             DeleteExistingModel(Item.ModelPath)

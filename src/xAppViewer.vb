@@ -138,7 +138,7 @@ Public Class xAppViewer
 
         ' Stops before any sign-in UI when there is no connectivity.
         If cCommon.CheckInternetAvailability = False Then
-            MessageBox.Show("Limited or no connectivity. Please check the internet connection.", ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(xMessages.LimitedConnectivity, ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         End If
 
@@ -185,14 +185,14 @@ Public Class xAppViewer
             TempPath = System.Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\ZenleLixCloud"
             '' Confirm wether the model is saved or not
             If ModelName = "(Untitled)" Then
-                MessageBox.Show("Model is not saved. Please save the model and try again later.", ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(xMessages.UnsavedModel, ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
             End If
 
             IsModelAnalyzed = True
 
             If System.IO.File.Exists(ModelNameAndPath) = False Then
-                MessageBox.Show("Model does not exist.", ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(xMessages.ModelNotFound, ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return erlt
             End If
 
@@ -245,7 +245,7 @@ Public Class xAppViewer
         Catch ex As OutOfMemoryException
             ' A cancellation, caught next, returns False with no log entry or message.
             HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.Fatal)
-            MessageBox.Show("System ran out of application memory.", ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(xMessages.OutOfMemory, ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Catch ex As cCancelProcessException
 
         Catch ex As Exception
