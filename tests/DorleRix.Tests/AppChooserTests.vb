@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 1: the program's start, where the user picks the ETABS or the SAP2000 uploader.
+''' The program's start, where the user picks the ETABS or the SAP2000 uploader.
 ''' </summary>
 <Collection("Program")>
 Public Class AppChooserTests

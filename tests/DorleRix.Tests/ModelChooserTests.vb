@@ -1,7 +1,7 @@
 Imports System.Reflection
 
 ''' <summary>
-''' Jobs 3 to 6 and 8 to 10: the dashboard (fModelChooser) of the demo account, signed in as the
+''' The dashboard (fModelChooser) of the demo account, signed in as the
 ''' program does it, on the Dropbox stand-in.
 ''' </summary>
 <Collection("Program")>

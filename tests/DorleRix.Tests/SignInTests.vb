@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 2: signing in to the cloud account through fSignInPage, as the dashboard opens it.
+''' Signing in to the cloud account through fSignInPage, as the dashboard opens it.
 ''' </summary>
 <Collection("Program")>
 Public Class SignInTests

@@ -5,7 +5,7 @@ Imports System.Text
 Imports System.Web.Script.Serialization
 
 ''' <summary>
-''' Job 7: uploading a model from the model chooser, through the handler that the newest installed
+''' Uploading a model from the model chooser, through the handler that the newest installed
 ''' host selects, and the refusals on the way.
 ''' </summary>
 <Collection("Program")>
