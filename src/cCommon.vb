@@ -11,23 +11,23 @@ Public Class cCommon
     ''' xAppViewer.EventsPublisher, so the status bar's cloud icon follows it.
     ''' </summary>
     Public Shared Function CheckInternetAvailability() As Boolean
-        Dim erlt As Boolean = False
+        Dim isReachable As Boolean = False
         Try
             Dim request As HttpWebRequest = CType(WebRequest.Create(My.Settings.ZenleLixCloudURL), HttpWebRequest)
             request.Timeout = 5000
             Using response As WebResponse = request.GetResponse()
-                erlt = True
+                isReachable = True
             End Using
         Catch ex As WebException
             ' A server that answers with an error status is still reachable.
-            erlt = ex.Response IsNot Nothing
+            isReachable = ex.Response IsNot Nothing
         Catch ex As Exception
         End Try
 
         If xAppViewer.EventsPublisher IsNot Nothing Then
-            xAppViewer.EventsPublisher.BroadCastCloudConnection(erlt)
+            xAppViewer.EventsPublisher.BroadCastCloudConnection(isReachable)
         End If
-        Return erlt
+        Return isReachable
     End Function
 
     ''' <summary>

@@ -33,12 +33,12 @@ Public Class cDropboxManager
         ' FileName is taken relative to the /UploadedModels folder; for "Tower.edb" the request
         ' goes to .../files/auto/UploadedModels/Tower.edb.
         Dim strRemoteModelPath As String = String.Format("https://api-content.dropbox.com/1/files/auto{0}/{1}", "/UploadedModels", FileName)
-        Dim strPathToFetch As Uri = New Uri(String.Format("{0}?access_token={1}", strRemoteModelPath, dropCloud.CliendToken))
+        Dim downloadUri As Uri = New Uri(String.Format("{0}?access_token={1}", strRemoteModelPath, dropCloud.CliendToken))
         Dim dropboxclient As New Net.WebClient
         ' The handler is attached before the download starts, so a fast completion cannot be
         ' missed.
         AddHandler dropboxclient.DownloadDataCompleted, AddressOf FileDownloadCompleted
-        dropboxclient.DownloadDataAsync(strPathToFetch)
+        dropboxclient.DownloadDataAsync(downloadUri)
     End Sub
 
     ''' <summary>
@@ -174,8 +174,6 @@ Public Class cDropboxManager
             headers.Add("Dropbox-API-Arg", fileInfo.ToString())
 
             Dim auth = New HttpAuthorization(AuthorizationType.Bearer, accessToken)
-            Dim serializer = New JavaScriptSerializer
-            Dim json = serializer.Serialize(New With {.path = serverPath})
             Dim url = "https://content.dropboxapi.com/2/files/upload"
             Dim body = New HttpParameterCollection()
             body.Add(fs)

@@ -9,13 +9,13 @@ Public Class cETABSInfo
     Public Function FindAllInstalledVersions() As List(Of cETABSVersionInfo)
         Dim root As String = "Software\Microsoft\Windows\CurrentVersion\Uninstall"
         Dim key As RegistryKey = Registry.LocalMachine.OpenSubKey(root)
-        Dim keyWow64 As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
+        Dim hklm64 As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
         Dim retList As List(Of cETABSVersionInfo) = New List(Of cETABSVersionInfo)
         Dim subkeys() As String = Nothing
-        Dim skX As RegistryKey = keyWow64.OpenSubKey(root)
-        subkeys = skX.GetSubKeyNames()
+        Dim uninstallKey As RegistryKey = hklm64.OpenSubKey(root)
+        subkeys = uninstallKey.GetSubKeyNames()
         For i As Integer = 0 To subkeys.Length - 1
-            Dim skey As RegistryKey = skX.OpenSubKey(subkeys(i))
+            Dim skey As RegistryKey = uninstallKey.OpenSubKey(subkeys(i))
             ' An entry lacking its install location or major version makes ToString fail on
             ' Nothing, and the empty Catch skips that whole entry.
             Try
@@ -66,8 +66,8 @@ Public Class cETABSInfo
                 skey?.Close()
             End Try
         Next
-        skX.Close()
-        keyWow64.Close()
+        uninstallKey.Close()
+        hklm64.Close()
         key.Close()
         ' An empty list is returned as-is, never Nothing.
         If Not retList Is Nothing AndAlso retList.Count > 0 Then

@@ -14,7 +14,7 @@ Public Class cResultsIO
         Dim loadComboToJson As String = cCommon.ConvertToJson(inLoadCombo)
 
         'Save to file
-        System.IO.File.WriteAllText(cResultsIO.GetModelResultlsDir(inUserId, inModelId) & Convert.ToString("LoadCombo.txt"), loadComboToJson)
+        System.IO.File.WriteAllText(cResultsIO.GetModelResultlsDir(inUserId, inModelId) & "LoadCombo.txt", loadComboToJson)
 
     End Sub
 
@@ -22,7 +22,7 @@ Public Class cResultsIO
         Dim loadCaseToJson As String = cCommon.ConvertToJson(inObj)
 
         'Save to file
-        System.IO.File.WriteAllText(cResultsIO.GetModelResultlsDir(inUserId, inModelId) & Convert.ToString("LoadCases.txt"), loadCaseToJson)
+        System.IO.File.WriteAllText(cResultsIO.GetModelResultlsDir(inUserId, inModelId) & "LoadCases.txt", loadCaseToJson)
 
     End Sub
     ''' <summary>
@@ -30,10 +30,10 @@ Public Class cResultsIO
     ''' </summary>
     Public Function GetLoadCases(inUserId As String, inModelId As String) As String
         Dim varLoadCases As String = String.Empty
-        Dim modelResultFileDir As String = cResultsIO.GetModelResultlsDir(inUserId, inModelId) & Convert.ToString("LoadCases.txt")
-        If System.IO.File.Exists(modelResultFileDir) Then
+        Dim loadCasesFilePath As String = cResultsIO.GetModelResultlsDir(inUserId, inModelId) & "LoadCases.txt"
+        If System.IO.File.Exists(loadCasesFilePath) Then
             'Read Json results file
-            varLoadCases = System.IO.File.ReadAllText(modelResultFileDir)
+            varLoadCases = System.IO.File.ReadAllText(loadCasesFilePath)
         End If
         Return varLoadCases
 
@@ -43,11 +43,8 @@ Public Class cResultsIO
     ''' Returns the Base64 GZip text as written, not JSON.
     ''' </summary>
     Public Function GetETABSModel(inUserId As String, inModelId As String) As String
-        Dim varModel As String = String.Empty
         'Read Json results file
-        varModel = System.IO.File.ReadAllText(cResultsIO.GetModelJsonDir(inUserId, inModelId) & Convert.ToString("\") & inModelId & ".txt")
-
-        Return varModel
+        Return System.IO.File.ReadAllText(cResultsIO.GetModelJsonDir(inUserId, inModelId) & "\" & inModelId & ".txt")
     End Function
 
     ''' <summary>
@@ -57,18 +54,18 @@ Public Class cResultsIO
     ''' </summary>
     Public Function GetAnalysisResults(inUserId As String, inModelId As String, inLoadCase As String, resultType As eResultType) As String
         Dim analysisResults As String = String.Empty
-        Dim modelResultFileDir As String = String.Empty
+        Dim resultFilePath As String = String.Empty
         If resultType = eResultType.ResultsSummary Then
-            modelResultFileDir = cResultsIO.GetModelResultlsDir(inUserId, inModelId)
+            resultFilePath = cResultsIO.GetModelResultlsDir(inUserId, inModelId)
         Else
-            modelResultFileDir = cResultsIO.GetModelResultlsDirForLoadCase(inUserId, inModelId, inLoadCase)
+            resultFilePath = cResultsIO.GetModelResultlsDirForLoadCase(inUserId, inModelId, inLoadCase)
         End If
         ' For example, ResultsSummary gives "...\Results\ResultsSummary.txt".
-        modelResultFileDir += System.Enum.GetName(GetType(eResultType), resultType) + ".txt"
+        resultFilePath += System.Enum.GetName(GetType(eResultType), resultType) + ".txt"
 
-        If System.IO.File.Exists(modelResultFileDir) Then
+        If System.IO.File.Exists(resultFilePath) Then
             'Read Json results file
-            analysisResults = System.IO.File.ReadAllText(modelResultFileDir)
+            analysisResults = System.IO.File.ReadAllText(resultFilePath)
         End If
 
         Return analysisResults
@@ -115,22 +112,22 @@ Public Class cResultsIO
         resultsToJson = resultsToJson.Replace(strRemoveSubstr, String.Empty)
 
         'Save JSon file to file
-        System.IO.File.WriteAllText(cResultsIO.GetModelJsonDir(inUserId, inModelId) & Convert.ToString("\") & inModelId & ".txt", CompressData(resultsToJson))
+        System.IO.File.WriteAllText(cResultsIO.GetModelJsonDir(inUserId, inModelId) & "\" & inModelId & ".txt", CompressData(resultsToJson))
     End Sub
     Public Sub SaveETABSModelStats(inUserId As String, inModelId As String, obj As Object)
         Dim resultsToJson As String = cCommon.ConvertToJson(obj)
 
         'Save to file
-        System.IO.File.WriteAllText(cResultsIO.GetModelJsonDir(inUserId, inModelId) & Convert.ToString("\") & inModelId & "info.txt", resultsToJson)
+        System.IO.File.WriteAllText(cResultsIO.GetModelJsonDir(inUserId, inModelId) & "\" & inModelId & "info.txt", resultsToJson)
     End Sub
     ''' <summary>
     ''' Any exception is caught and ignored, and the caller gets no sign the file was not written.
     ''' </summary>
     Public Sub SaveImage(inUserId As String, inModelId As String, img As Bitmap)
         Try
-            Dim modelJsonFilePath As String = cResultsIO.GetModelJsonDir(inUserId, inModelId)
-            modelJsonFilePath = modelJsonFilePath & Convert.ToString("\") & inModelId & ".bmp"
-            img.Save(modelJsonFilePath)
+            Dim imageFilePath As String = cResultsIO.GetModelJsonDir(inUserId, inModelId)
+            imageFilePath = imageFilePath & "\" & inModelId & ".bmp"
+            img.Save(imageFilePath)
         Catch ex As Exception
 
         End Try
@@ -139,7 +136,7 @@ Public Class cResultsIO
     Public Sub SaveImageBase64(inUserId As String, inModelId As String, img As Bitmap)
         Try
             Dim modelBase64FilePath As String = cResultsIO.GetModelJsonDir(inUserId, inModelId)
-            modelBase64FilePath = modelBase64FilePath & Convert.ToString("\") & inModelId & ".b64"
+            modelBase64FilePath = modelBase64FilePath & "\" & inModelId & ".b64"
 
             Dim strBase64 As String
             ' Using disposes the caller's bitmap, so img cannot be used after this call.
@@ -188,9 +185,9 @@ Public Class cResultsIO
         Return strResultsPath
     End Function
     Public Sub SaveModeSahpeNumers(inUserId As String, inModelId As String, inLoadCase As String, inModeNumbers As List(Of String))
-        Dim strModTomJson As String = cCommon.ConvertToJson(inModeNumbers)
+        Dim modeNumbersJson As String = cCommon.ConvertToJson(inModeNumbers)
 
-        System.IO.File.WriteAllText(cResultsIO.GetModelResultlsDirForLoadCase(inUserId, inModelId, inLoadCase) & Convert.ToString("Modes.txt"), strModTomJson)
+        System.IO.File.WriteAllText(cResultsIO.GetModelResultlsDirForLoadCase(inUserId, inModelId, inLoadCase) & "Modes.txt", modeNumbersJson)
     End Sub
     Private Shared Function GetModelJsonDir(inUserId As String, inModelId As String) As String
         Dim strResultsPath As String = System.IO.Path.Combine(xAppViewer.TempPath + String.Format("\{1}\Structural\", inUserId, inModelId))
@@ -311,10 +308,10 @@ Public Class cResultsIO
         Dim iDirLen As Integer = If(sInDir(sInDir.Length - 1) = Path.DirectorySeparatorChar, sInDir.Length, sInDir.Length + 1)
 
         Using outFile As FileStream = New FileStream(sOutFile, FileMode.Create, FileAccess.Write, FileShare.None)
-            Using str As GZipStream = New GZipStream(outFile, CompressionMode.Compress)
+            Using zipStream As GZipStream = New GZipStream(outFile, CompressionMode.Compress)
                 For Each sFilePath As String In sFiles
                     Dim sRelativePath As String = sFilePath.Substring(iDirLen)
-                    CompressFile(sInDir, sRelativePath, str)
+                    CompressFile(sInDir, sRelativePath, zipStream)
                 Next
             End Using
         End Using

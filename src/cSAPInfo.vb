@@ -10,9 +10,9 @@ Public Class cSAPInfo
         Dim root As String = "Software\Microsoft\Windows\CurrentVersion\Uninstall"
         Dim retList As List(Of cSAPVersionInfo) = New List(Of cSAPVersionInfo)
 
-        Dim keyWow64 As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
-        ReadEntries(keyWow64.OpenSubKey(root), retList)
-        keyWow64.Close()
+        Dim hklm64 As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
+        ReadEntries(hklm64.OpenSubKey(root), retList)
+        hklm64.Close()
 
         ' In a 32-bit process this view is redirected to the 32-bit uninstall keys.
         ReadEntries(Registry.LocalMachine.OpenSubKey(root), retList)

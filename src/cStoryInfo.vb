@@ -33,13 +33,12 @@ Public Class cStoryInfo
 
 
     ''' <summary>
-    ''' Arguments map one-to-one onto the fields in declaration order. The plural parameter names
-    ''' still take single values.
+    ''' Arguments map one-to-one onto the fields in declaration order.
     ''' </summary>
-    Public Sub New(inStoryNames As String, inStoryElevations As Double, inStoryHeights As Double, inIsMasterStory As Boolean, inSimilarToStory As String, inSpliceAbove As Boolean, inSpliceHeight As Double)
-        StoryName = inStoryNames
-        StoryElevation = inStoryElevations
-        StoryHeight = inStoryHeights
+    Public Sub New(inStoryName As String, inStoryElevation As Double, inStoryHeight As Double, inIsMasterStory As Boolean, inSimilarToStory As String, inSpliceAbove As Boolean, inSpliceHeight As Double)
+        StoryName = inStoryName
+        StoryElevation = inStoryElevation
+        StoryHeight = inStoryHeight
         IsMasterStory = inIsMasterStory
         SimilarToStory = inSimilarToStory
         SpliceAbove = inSpliceAbove

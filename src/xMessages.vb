@@ -104,11 +104,7 @@ Public Class xMessages
     ''' moment; a later change to AppType does not update the text.
     ''' </summary>
     Public Shared MultipleInstancesOfApp As String = String.Format("Multiple instances of {0} are running. Kindly close other instances and try again.", xAppViewer.AppType.ToString)
-    ''' <summary>
-    ''' String.Format gets no arguments here, and the text has no placeholders, so the result equals
-    ''' the literal.
-    ''' </summary>
-    Public Shared FailedToFindApp As String = String.Format("Could not find the supported versions of ETABS on this computer. Model cannot be processed.")
+    Public Shared FailedToFindApp As String = "Could not find the supported versions of ETABS on this computer. Model cannot be processed."
     ''' <summary>
     ''' Shared fields rather than constants, so they can be reassigned at run time and every reader
     ''' sees the new text.
@@ -116,7 +112,7 @@ Public Class xMessages
     Public Shared FailedToStartETABS As String = "Could not start ETABS. Please try again later."
     Public Shared FailedToConnectETABS As String = "Could not connect to ETABS. Please try again later"
 
-    Public Shared FailedToFindSAP2000 As String = String.Format("Could not find the supported versions of SAP2000 on this computer. Model cannot be processed.")
+    Public Shared FailedToFindSAP2000 As String = "Could not find the supported versions of SAP2000 on this computer. Model cannot be processed."
     Public Shared FailedToStartSAP2000 As String = "Could not start SAP2000. Please try again later."
     Public Shared FailedToConnectSAP2000 As String = "Could not connect to SAP2000. Please try again later."
 End Class
