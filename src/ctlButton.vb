@@ -140,7 +140,7 @@ Public Class ctlButton
         Return loadedImage
     End Function
 
-    Property Wall() As cCloudModelInfo
+    Property ModelInfo() As cCloudModelInfo
         Get
             Return mObject
         End Get
@@ -209,7 +209,7 @@ Public Class ctlButton
     ''' mType must derive from cCloudModelInfo and have a public parameterless constructor.
     ''' Otherwise this throws rather than returning False.
     ''' </summary>
-    Function InitializeWall() As Boolean
+    Function InitializeModelInfo() As Boolean
         If mType Is Nothing Then
             Return False
         Else
@@ -265,17 +265,17 @@ Public Class ctlButton
 
     Private Async Sub DownloadFile()
 
-        ' The model is read once, so a later change to Wall does not affect this download.
-        Dim obj As cCloudModelInfo = mObject
+        ' The model is read once, so a later change to ModelInfo does not affect this download.
+        Dim cloudModel As cCloudModelInfo = mObject
         Try
             Dim service As cAvailableCloudService = cCommon.GetConfiguredService(xAppViewer.SelectedCloud)
             Dim dbx As New Dropbox.Api.DropboxClient(service.CliendToken)
             ' For example, ModelPath "/Models/A" and ModelName "Beam" give
             ' "/Models/A/Structural/Beam.b64", a text file holding the base64 preview.
-            Dim path As String = $"{obj.ModelPath}/Structural/{obj.ModelName}.b64"
-            Dim model = Await dbx.Files.DownloadAsync(path)
+            Dim path As String = $"{cloudModel.ModelPath}/Structural/{cloudModel.ModelName}.b64"
+            Dim response = Await dbx.Files.DownloadAsync(path)
 
-            Dim Base64string As String = Await model.GetContentAsStringAsync()
+            Dim Base64string As String = Await response.GetContentAsStringAsync()
 
             SafeInvoke(Sub() miIcon.Image = LoadImage(Base64string))
         Catch ex As Exception

@@ -13,7 +13,7 @@ Public Class ctlContainer
     ''' another panel reports a selection.
     ''' </summary>
     Sub New()
-        AddHandler xAppViewer.EventsPublisher.ReportModelSelected, AddressOf miContainer_ObjectSelected
+        AddHandler xAppViewer.EventsPublisher.ReportModelSelected, AddressOf EventsPublisher_ReportModelSelected
         InitializeComponent()
         Me.Dock = DockStyle.Fill
         mShowCaption = True
@@ -48,7 +48,7 @@ Public Class ctlContainer
     End Sub
 
     ''' <summary>
-    ''' Matches by ModelID and removes only the first match, and every button must have a Wall. Exit
+    ''' Matches by ModelID and removes only the first match, and every button must have a ModelInfo. Exit
     ''' For is needed because removing shifts the collection under the fixed loop bound.
     ''' </summary>
     Sub Remove(inModelInfo As cCloudModelInfo)
@@ -56,7 +56,7 @@ Public Class ctlContainer
             Dim btn As ctlButton = TryCast(miLayout.Controls(i),
                                            ctlButton)
             If btn IsNot Nothing Then
-                If btn.Wall.ModelID = inModelInfo.ModelID Then
+                If btn.ModelInfo.ModelID = inModelInfo.ModelID Then
                     miLayout.Controls.Remove(miLayout.Controls(i))
                     btn.Dispose()
                     xAppViewer.UploadedModels.Remove(inModelInfo)
@@ -78,7 +78,7 @@ Public Class ctlContainer
     ''' </summary>
     Default ReadOnly Property [Object](inIndex As Integer) As cCloudModelInfo
         Get
-            Return DirectCast(miLayout.Controls(inIndex), ctlButton).Wall
+            Return DirectCast(miLayout.Controls(inIndex), ctlButton).ModelInfo
         End Get
     End Property
 
@@ -101,19 +101,19 @@ Public Class ctlContainer
         Dim button As ctlButton = DirectCast(Sender, ctlButton)
         button.Selected = True
 
-        If button.Wall Is Nothing Then
+        If button.ModelInfo Is Nothing Then
 
             ' If no model can be created, mObject keeps the previous selection and that is what
             ' gets reported.
-            If button.InitializeWall Then
-                mObject = button.Wall
+            If button.InitializeModelInfo Then
+                mObject = button.ModelInfo
             End If
         Else
-            mObject = button.Wall
+            mObject = button.ModelInfo
         End If
         RaiseEvent ObjectSelected(Me, mObject)
         ' Other panels receive this and clear their selections, while this panel skips itself in
-        ' miContainer_ObjectSelected.
+        ' EventsPublisher_ReportModelSelected.
         xAppViewer.EventsPublisher.ReportModelSelectionStatus(Me)
     End Sub
 
@@ -140,11 +140,11 @@ Public Class ctlContainer
     ''' overflows.
     ''' </summary>
     Function GetSize() As Integer
-        Dim BtnWidth As Integer
-        BtnWidth = CInt(Math.Floor(miLayout.Width / 118))
-        Dim BtnCount As Integer = CInt(Math.Ceiling(miLayout.Controls.Count / BtnWidth))
-        Dim height As Double = 126 * BtnCount
-        If BtnCount = 1 Then
+        Dim columnCount As Integer
+        columnCount = CInt(Math.Floor(miLayout.Width / 118))
+        Dim rowCount As Integer = CInt(Math.Ceiling(miLayout.Controls.Count / columnCount))
+        Dim height As Double = 126 * rowCount
+        If rowCount = 1 Then
             height += 20
         Else
             height += 12
@@ -153,7 +153,7 @@ Public Class ctlContainer
 
     End Function
 
-    Private Sub miContainer_ObjectSelected(sender As Object)
+    Private Sub EventsPublisher_ReportModelSelected(sender As Object)
         If Not Me Is sender Then
             For Each ctl As ctlButton In miLayout.Controls
                 If ctl.Selected Then

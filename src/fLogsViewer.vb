@@ -24,7 +24,6 @@ Public Class fLogsViewer
             ' Null or empty messages add no row.
             If (Not String.IsNullOrEmpty(inMessage)) Then
                 ' Create Message
-                Dim newMessage As String = inMessage
                 Dim newMessageImageKey As String = String.Empty
 
                 Select Case inMessageType
@@ -35,7 +34,7 @@ Public Class fLogsViewer
                 End Select
 
                 ' Add the message
-                Me.DataGridView1.Rows.Add(newMessageImageKey, newMessage)
+                Me.DataGridView1.Rows.Add(newMessageImageKey, inMessage)
 
                 ' verify scroll
                 If (Me.DataGridView1.FirstDisplayedScrollingRowIndex <> -1) Then

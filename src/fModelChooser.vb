@@ -18,7 +18,7 @@ Public Class fModelChooser
     Private WithEvents Subscriber As New cEventsPublisher
     Private tGrdView As DataGridView
 
-    Private Sub fCloudStorage_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub fModelChooser_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         tsbChangeView.Tag = "grid"
         Initialize()
         ' The publisher is created here if needed so the handlers below have something to attach
@@ -93,7 +93,7 @@ Public Class fModelChooser
 #Region "Dropbox Methods"
 
     Private m_Service As cAvailableCloudService
-    Private m_FolderUploaded As Object = False
+    Private m_FolderUploaded As Boolean = False
     Public Property CurrentPath As String = ""
 
     Public Property Files As Dictionary(Of String, String)
@@ -118,7 +118,7 @@ Public Class fModelChooser
             Dim client = New Dropbox.Api.DropboxClient(m_Service.CliendToken)
             Dim userResult As IAsyncResult = client.Users.BeginGetCurrentAccount(Nothing, Nothing)
             Dim currentAccount As Dropbox.Api.Users.Account = client.Users.EndGetCurrentAccount(userResult)
-            Dim name = currentAccount.AccountId
+            Dim accountId = currentAccount.AccountId
             xAppViewer.SelectedCloud = eCloudStorage.Dropbox
             UpdateStaus(xMessages.ConnectedDropBox, False)
             UpdateDropboxList()
@@ -250,24 +250,24 @@ Public Class fModelChooser
 
         ' Each group has its own container. All of them report to one handler, so a selection in
         ' any group sets m_SelectedModel.
-        Dim miContainer As New ctlContainer
-        AddHandler miContainer.ObjectSelected, AddressOf Me.miContainer_ObjectSelected
+        Dim todayContainer As New ctlContainer
+        AddHandler todayContainer.ObjectSelected, AddressOf Me.Container_ObjectSelected
         'Today
         If TodaysList.Count > 0 Then
-            Dim grpPlan As New GroupBox
-            grpPlan.Width = FlowLayoutPanel1.Width
+            Dim grp As New GroupBox
+            grp.Width = FlowLayoutPanel1.Width
             ' This is only the starting height. RefreshLayout sets it to the container's
             ' GetSize().
-            grpPlan.Height = miContainer.Height
-            grpPlan.Text = String.Format("Total Models ({0})", TodaysList.Count)
+            grp.Height = todayContainer.Height
+            grp.Text = String.Format("Total Models ({0})", TodaysList.Count)
             Me.Invoke(New Action(Sub()
-                                     grpPlan.Controls.Add(miContainer)
-                                     FlowLayoutPanel1.Controls.Add(grpPlan)
+                                     grp.Controls.Add(todayContainer)
+                                     FlowLayoutPanel1.Controls.Add(grp)
                                  End Sub))
         End If
         For Each model As cCloudModelInfo In TodaysList
             Me.Invoke(New Action(Sub()
-                                     miContainer.Add(model, "")
+                                     todayContainer.Add(model, "")
                                  End Sub))
             ' The layout is refreshed after each model so the group's height follows its
             ' container.
@@ -277,60 +277,60 @@ Public Class fModelChooser
             Application.DoEvents()
         Next
         'Earlier this week
-        Dim mdlContainer As New ctlContainer
-        AddHandler mdlContainer.ObjectSelected, AddressOf Me.miContainer_ObjectSelected
+        Dim thisWeekContainer As New ctlContainer
+        AddHandler thisWeekContainer.ObjectSelected, AddressOf Me.Container_ObjectSelected
         If ThisWeekList.Count > 0 Then
-            Dim grpmdl As New GroupBox
-            grpmdl.Width = FlowLayoutPanel1.Width
-            grpmdl.Height = mdlContainer.Height
-            grpmdl.Text = String.Format("Earlier this week ({0})", ThisWeekList.Count)
+            Dim grp As New GroupBox
+            grp.Width = FlowLayoutPanel1.Width
+            grp.Height = thisWeekContainer.Height
+            grp.Text = String.Format("Earlier this week ({0})", ThisWeekList.Count)
             Me.Invoke(New Action(Sub()
-                                     grpmdl.Controls.Add(mdlContainer)
-                                     FlowLayoutPanel1.Controls.Add(grpmdl)
+                                     grp.Controls.Add(thisWeekContainer)
+                                     FlowLayoutPanel1.Controls.Add(grp)
                                  End Sub))
         End If
-        For Each lPlanModel As cCloudModelInfo In ThisWeekList
+        For Each model As cCloudModelInfo In ThisWeekList
             Me.Invoke(New Action(Sub()
-                                     mdlContainer.Add(lPlanModel, "")
+                                     thisWeekContainer.Add(model, "")
                                  End Sub))
         Next
         'Earlier this year - Month wise
 
-        Dim PreviousPlanContainer As New ctlContainer
-        AddHandler PreviousPlanContainer.ObjectSelected, AddressOf Me.miContainer_ObjectSelected
+        Dim thisYearContainer As New ctlContainer
+        AddHandler thisYearContainer.ObjectSelected, AddressOf Me.Container_ObjectSelected
         If CurrentYearList.Count > 0 Then
-            Dim grpPlan As New GroupBox
-            grpPlan.Width = FlowLayoutPanel1.Width
-            grpPlan.Height = PreviousPlanContainer.Height
-            grpPlan.Text = String.Format("Earlier this year ({0})", CurrentYearList.Count)
+            Dim grp As New GroupBox
+            grp.Width = FlowLayoutPanel1.Width
+            grp.Height = thisYearContainer.Height
+            grp.Text = String.Format("Earlier this year ({0})", CurrentYearList.Count)
             Me.Invoke(New Action(Sub()
-                                     grpPlan.Controls.Add(PreviousPlanContainer)
-                                     FlowLayoutPanel1.Controls.Add(grpPlan)
+                                     grp.Controls.Add(thisYearContainer)
+                                     FlowLayoutPanel1.Controls.Add(grp)
                                  End Sub))
         End If
         For Each model As cCloudModelInfo In CurrentYearList
             Me.Invoke(New Action(Sub()
-                                     PreviousPlanContainer.Add(model, "")
+                                     thisYearContainer.Add(model, "")
                                  End Sub))
         Next
         'Last year or older
-        Dim PastPlanContainer As ctlContainer = New ctlContainer
-        AddHandler PastPlanContainer.ObjectSelected, AddressOf Me.miContainer_ObjectSelected
+        Dim olderContainer As ctlContainer = New ctlContainer
+        AddHandler olderContainer.ObjectSelected, AddressOf Me.Container_ObjectSelected
 
         If inModelList.Count > 0 Then
-            Dim grpPlan As New GroupBox
-            grpPlan.Width = FlowLayoutPanel1.Width
-            grpPlan.Height = PastPlanContainer.Height
-            grpPlan.Text = String.Format("A long time ago ({0})", inModelList.Count)
+            Dim grp As New GroupBox
+            grp.Width = FlowLayoutPanel1.Width
+            grp.Height = olderContainer.Height
+            grp.Text = String.Format("A long time ago ({0})", inModelList.Count)
             Me.Invoke(New Action(Sub()
-                                     grpPlan.Controls.Add(PastPlanContainer)
-                                     FlowLayoutPanel1.Controls.Add(grpPlan)
+                                     grp.Controls.Add(olderContainer)
+                                     FlowLayoutPanel1.Controls.Add(grp)
                                  End Sub))
 
         End If
         For Each model As cCloudModelInfo In inModelList
             Me.Invoke(New Action(Sub()
-                                     PastPlanContainer.Add(model, "")
+                                     olderContainer.Add(model, "")
                                  End Sub))
         Next
     End Sub
@@ -355,11 +355,11 @@ Public Class fModelChooser
         tGrdView.ReadOnly = True
         tGrdView.MultiSelect = False
         For Each model As cCloudModelInfo In inModelList
-            ' The row keeps its model in Tag for DataGridView1_SelectionChanged.
+            ' The row keeps its model in Tag for tGrdView_SelectionChanged.
             Dim index As Integer = tGrdView.Rows.Add(model.ModelName)
             tGrdView.Rows(index).Tag = model
         Next
-        AddHandler tGrdView.SelectionChanged, AddressOf DataGridView1_SelectionChanged
+        AddHandler tGrdView.SelectionChanged, AddressOf tGrdView_SelectionChanged
         Dim grp As New GroupBox
         grp.Padding = New Padding(10, 5, 10, 10)
         grp.Dock = DockStyle.Fill
@@ -480,7 +480,7 @@ Public Class fModelChooser
         End If
     End Sub
 
-    Private Sub DataGridView1_SelectionChanged(sender As Object, e As EventArgs)
+    Private Sub tGrdView_SelectionChanged(sender As Object, e As EventArgs)
         If tGrdView Is Nothing Then
             Exit Sub
         End If
@@ -494,7 +494,7 @@ Public Class fModelChooser
         End If
     End Sub
 
-    Private Sub miContainer_ObjectSelected(sender As Object, inObject As cCloudModelInfo)
+    Private Sub Container_ObjectSelected(sender As Object, inObject As cCloudModelInfo)
         m_SelectedModel = inObject
     End Sub
 
@@ -640,7 +640,7 @@ Public Class fModelChooser
 
         ' The model is uploaded directly only when a path is set and the file exists. Otherwise
         ' the user picks a file.
-        If Not (String.IsNullOrEmpty(xAppViewer.ModelNameAndPath) OrElse Not File.Exists(xAppViewer.ModelNameAndPath)) Then
+        If Not String.IsNullOrEmpty(xAppViewer.ModelNameAndPath) AndAlso File.Exists(xAppViewer.ModelNameAndPath) Then
             UploadModel()
 
         Else
@@ -669,8 +669,7 @@ Public Class fModelChooser
                         Dim files As New List(Of String)
                         ' Upload only sends directories, so this path must be a folder in TempPath
                         ' named after the extracted model.
-                        Dim tempNewName As String = xAppViewer.TempPath & "\" & Path.GetFileNameWithoutExtension(xAppViewer.ExtractedModelPath)
-                        files.Add(tempNewName)
+                        files.Add(xAppViewer.TempPath & "\" & Path.GetFileNameWithoutExtension(xAppViewer.ExtractedModelPath))
                         Upload(files.ToArray(), xAppViewer.CloudStorageDirectory)
                     End If
                 ' Other storage choices do nothing here.
@@ -748,8 +747,7 @@ Public Class fModelChooser
                     ' control.
                     pctrl = TryCast(ctrl.Controls(0), ctlContainer)
                     If pctrl IsNot Nothing Then
-                        Dim H As Integer = pctrl.GetSize()
-                        ctrl.Height = H
+                        ctrl.Height = pctrl.GetSize()
                     End If
                 End If
             Next

@@ -55,7 +55,7 @@ Public Class xAppViewer
     ''' <summary>
     ''' Gets or sets the name of the application.
     ''' </summary>
-    Public Shared ApplicationName As String = "ValneFen"
+    Public Shared ApplicationName As String = ApplicationNameConst
 
     ''' <summary>
     ''' Gets or sets the name of the application mode[STANDALONE/REMOTE]. 
@@ -172,9 +172,9 @@ Public Class xAppViewer
     ''' </summary>
     ''' <returns>True if the extraction process is successful. Returns false if the extraction process is Cancelled or fails</returns>
     Public Shared Function ExtractData() As Boolean
-        ' erlt stays False on every failure path and becomes True only after a non-critical
+        ' result stays False on every failure path and becomes True only after a non-critical
         ' outcome.
-        Dim erlt As Boolean = False
+        Dim result As Boolean = False
         Try
 
             ' The caller must set ModelNameAndPath first. Finally clears it in STANDALONE and
@@ -193,7 +193,7 @@ Public Class xAppViewer
 
             If System.IO.File.Exists(ModelNameAndPath) = False Then
                 MessageBox.Show(xMessages.ModelNotFound, ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Return erlt
+                Return result
             End If
 
             Dim appHandler As IOAPIHandler = Nothing
@@ -240,7 +240,7 @@ Public Class xAppViewer
             ' The path is built from UploadOptions.ModelName, which can differ from the ModelName
             ' taken from the file path.
             ExtractedModelPath = IO.Path.Combine(TempPath & String.Format("\{0}.crd", UploadOptions.ModelName))
-            erlt = True
+            result = True
 
         Catch ex As OutOfMemoryException
             ' A cancellation, caught next, returns False with no log entry or message.
@@ -258,7 +258,7 @@ Public Class xAppViewer
                 ModelNameAndPath = String.Empty
             End If
         End Try
-        Return erlt
+        Return result
     End Function
 
     ''' <summary>
@@ -288,26 +288,26 @@ Public Class xAppViewer
     ''' </summary>
     Public Shared Sub SaveImageFile(inUserID As String, inModelID As String, inModelPath As String)
         Dim results = New cResultsIO
-        Dim icon = ExtractIconFromZipFile(inModelPath)
+        Dim icon = ExtractIconFromModelFile(inModelPath)
         If icon IsNot Nothing Then
             results.SaveImageBase64(inUserID, inModelID, icon)
         End If
     End Sub
 
-#Region "Extract Icon from ZIP File"
+#Region "Extract Icon from Model File"
 
     ''' <summary>
     ''' Layout read here: three 16-byte blocks, then a 4-byte Int32 length, then that many image
     ''' bytes. The first block must start with "ETABS" or "SAP20". Any read or decode error is
     ''' logged and returns Nothing.
     ''' </summary>
-    Private Shared Function ExtractIconFromZipFile(ByRef InFileName As String) As Bitmap
+    Private Shared Function ExtractIconFromModelFile(ByRef InFileName As String) As Bitmap
         Try
             Using fileStream = New FileStream(InFileName, FileMode.Open, FileAccess.Read, FileShare.Read)
 
                 Dim bytes(15) As Byte
                 fileStream.Read(bytes, 0, 16)
-                If ETABSFile(ByteArraytoStr(bytes)) Then
+                If IsModelFileHeader(ByteArraytoStr(bytes)) Then
 
                     ' The second and third blocks are read only to move the stream forward; their
                     ' text is discarded.
@@ -337,18 +337,18 @@ Public Class xAppViewer
     ''' True only when the text begins with "ETABS" or "SAP20". Option Compare Text makes the match
     ''' case-insensitive. Strings shorter than five characters return False.
     ''' </summary>
-    Private Shared Function ETABSFile(ByVal inStr As String) As Boolean
-        Dim erlt As Boolean
+    Private Shared Function IsModelFileHeader(ByVal inStr As String) As Boolean
+        Dim result As Boolean
         If Len(inStr) >= 5 Then
             If Left(inStr, 5) = "ETABS" Or Left(inStr, 5) = "SAP20" Then
-                erlt = True
+                result = True
             Else
-                erlt = False
+                result = False
             End If
         Else
-            erlt = False
+            result = False
         End If
-        Return erlt
+        Return result
     End Function
 
     ''' <summary>
@@ -383,8 +383,7 @@ Public Class xAppViewer
     Public Shared Function GetNumberOfInstancesSelectedApp() As List(Of Process)
         Dim processList = New List(Of Process)
         Try
-            Dim processes() As Process = Process.GetProcesses()
-            For Each element As Process In processes
+            For Each element As Process In Process.GetProcesses()
                 If element.ProcessName = ProcessName Then
                     processList.Add(element)
                 End If
@@ -400,7 +399,7 @@ Public Class xAppViewer
     ''' </summary>
     ''' <returns>An <see cref="IOAPIHandler"/> based on the version of SAP2000, or Nothing if no supported version is found.</returns>
     Private Shared Function GetSAPObject() As IOAPIHandler
-        Dim erlt As IOAPIHandler = Nothing
+        Dim result As IOAPIHandler = Nothing
 
 
         ' STANDALONE starts a new instance from an installed version. Other modes attach to a
@@ -416,7 +415,7 @@ Public Class xAppViewer
 
             If installedVersions.Count = 0 Then
                 MessageBox.Show(xMessages.FailedToFindSAP2000, ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Return erlt
+                Return result
             End If
 
             ' Uses the first entry the finder returns, so the version chosen depends on the
@@ -428,18 +427,18 @@ Public Class xAppViewer
             ' the v19 handler.
             If verInfo.VersionMajor < 19 Then
                 MessageBox.Show(xMessages.FailedToFindSAP2000, ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Return erlt
+                Return result
             End If
 
 
             If verInfo.VersionMajor > 20 Then
                 Dim helper = New SAP2000v1.Helper()
                 Dim SapObject As SAP2000v1.cOAPI = helper.CreateObject(sapPath)
-                erlt = New SAPHandler(SapObject, "2")
+                result = New SAPHandler(SapObject, SAP2000VERSION)
             Else
                 Dim helper = New SAP2000v19.Helper()
                 Dim SapObject As SAP2000v19.cOAPI = helper.CreateObject(sapPath)
-                erlt = New SAPHandlerV19(SapObject, "2")
+                result = New SAPHandlerV19(SapObject, SAP2000VERSION)
             End If
         Else
             ' GetObject throws when no matching object is registered as running. ExtractData's
@@ -448,16 +447,16 @@ Public Class xAppViewer
             Select Case True
                 ' v19 and v20 objects are both routed to the v19 handler.
                 Case TypeOf SapObject Is SAP2000v19.cOAPI, TypeOf SapObject Is SAP2000v20.cOAPI
-                    erlt = New SAPHandlerV19(TryCast(SapObject, SAP2000v19.cOAPI), "2")
+                    result = New SAPHandlerV19(TryCast(SapObject, SAP2000v19.cOAPI), SAP2000VERSION)
                 Case TypeOf SapObject Is SAP2000v1.cOAPI
-                    erlt = New SAPHandler(TryCast(SapObject, SAP2000v1.cOAPI), "2")
+                    result = New SAPHandler(TryCast(SapObject, SAP2000v1.cOAPI), SAP2000VERSION)
                 Case Else
                     MessageBox.Show(xMessages.FailedToFindSAP2000, ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    Return erlt
+                    Return result
             End Select
         End If
 
-        Return erlt
+        Return result
     End Function
 
 
@@ -466,7 +465,7 @@ Public Class xAppViewer
     ''' </summary>
     ''' <returns>An <see cref="IOAPIHandler"/> based on the version of ETABS, or Nothing if no supported version is found.</returns>
     Private Shared Function GetETBASObject() As IOAPIHandler
-        Dim erlt As IOAPIHandler = Nothing
+        Dim result As IOAPIHandler = Nothing
 
         If ApplicationMode = eAppMode.STANDALONE Then
             '---------------------------------------------------------------------------------------------------
@@ -477,7 +476,7 @@ Public Class xAppViewer
             Dim installedVersions = etabsInfo.FindAllInstalledVersions()
             If installedVersions.Count = 0 Then
                 MessageBox.Show(xMessages.FailedToFindApp, ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Return erlt
+                Return result
             End If
 
 
@@ -488,17 +487,17 @@ Public Class xAppViewer
             ' the ETABS2016 handler.
             If verInfo.VersionMajor < 16 Then
                 MessageBox.Show(xMessages.FailedToConnectETABS, ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Return erlt
+                Return result
             End If
 
             If verInfo.VersionMajor > 17 Then
                 Dim helper = New ETABSv1.Helper()
                 Dim ETABSObject As ETABSv1.cOAPI = helper.CreateObject(etabsPath)
-                erlt = New ETABSHandler(ETABSObject, "2")
+                result = New ETABSHandler(ETABSObject, ETABSVERSION)
             Else
                 Dim helper = New ETABS2016.Helper()
                 Dim ETABSObject As ETABS2016.cOAPI = helper.CreateObject(etabsPath)
-                erlt = New ETABSHandlerV16(ETABSObject, "2")
+                result = New ETABSHandlerV16(ETABSObject, ETABSVERSION)
             End If
         Else
             ' GetObject throws when no matching object is registered as running. ExtractData's
@@ -506,16 +505,16 @@ Public Class xAppViewer
             Dim ETABSobject = GetObject(Nothing, "ZENLELIX.ETABS.API.ETABSObject")
             Select Case True
                 Case TypeOf ETABSobject Is ETABSv17.cOAPI Or TypeOf ETABSobject Is ETABS2016.cOAPI
-                    erlt = New ETABSHandlerV16(TryCast(ETABSobject, ETABS2016.cOAPI), "2")
+                    result = New ETABSHandlerV16(TryCast(ETABSobject, ETABS2016.cOAPI), ETABSVERSION)
                 Case TypeOf ETABSobject Is ETABSv1.cOAPI
-                    erlt = New ETABSHandler(TryCast(ETABSobject, ETABSv1.cOAPI), "2")
+                    result = New ETABSHandler(TryCast(ETABSobject, ETABSv1.cOAPI), ETABSVERSION)
                 Case Else
                     MessageBox.Show(xMessages.FailedToConnectETABS, ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    Return erlt
+                    Return result
             End Select
         End If
 
-        Return erlt
+        Return result
     End Function
 
 
