@@ -178,8 +178,7 @@ Public Class ETABSHandler
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
             ' The remoting failure is logged first and then rethrown with the connection-failure
             ' message, so the caller sees one message for every lost connection to ETABS.
-            ex = New System.Runtime.Remoting.RemotingException(xMessages.FailedToConnectETABS)
-            Throw ex
+            Throw New System.Runtime.Remoting.RemotingException(xMessages.FailedToConnectETABS)
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
             tMsg.AddMessage(xMessages.ErrorWhileProcessing, eMessageType.CricalError)
@@ -240,20 +239,20 @@ Public Class ETABSHandler
 
                             Select Case sGridSysType
                                 Case "Cylindrical"
-                                    Dim myX, myY, myRz, myBsm As Double
+                                    Dim myX, myY, myRz, myBubbleSize As Double
                                     myX = 0.0
                                     myY = 0.0
                                     myRz = 0.0
-                                    myBsm = 0.0
+                                    myBubbleSize = 0.0
 
-                                    Dim myXIsVisible As Boolean = False
+                                    Dim myStoryRangeIsDefault As Boolean = False
                                     Dim myYIsVisible As Boolean = False
                                     Dim myZIsVisible As Boolean = False
-                                    Dim myXBubble As String = String.Empty
-                                    Dim myYBubble As String = String.Empty
+                                    Dim myTopStory As String = String.Empty
+                                    Dim myBottomStory As String = String.Empty
                                     Dim myZBubble As Double = 0.0
+                                    Dim myGridColor As Integer = 0
                                     Dim myNumRLines As Integer = 0
-                                    Dim myNumCLines As Integer = 0
                                     ' These one-element arrays are placeholders passed ByRef. The
                                     ' API call replaces them with arrays sized to the grid line
                                     ' counts.
@@ -266,19 +265,17 @@ Public Class ETABSHandler
                                     Dim myAngles() As Double = New Double(0) {}
                                     Dim myCGridVisible() As Boolean = New Boolean(0) {}
                                     Dim myCLineBubble() As String = New String(0) {}
-                                    If SapModel.GridSys.GetGridSysCylindrical(stringName(i), myX, myY, myRz, myXIsVisible, myXBubble, myYBubble, myBsm, myNumRLines, myNumCLines, myRGridIDs, myRadii, myRGridVisible, myRLineBubble, myNumTLines, myCGridIDs, myAngles, myCGridVisible, myCLineBubble) = 0 Then
+                                    If SapModel.GridSys.GetGridSysCylindrical(stringName(i), myX, myY, myRz, myStoryRangeIsDefault, myTopStory, myBottomStory, myBubbleSize, myGridColor, myNumRLines, myRGridIDs, myRadii, myRGridVisible, myRLineBubble, myNumTLines, myCGridIDs, myAngles, myCGridVisible, myCLineBubble) = 0 Then
                                         Dim myXGridLines, myYGridLines As New List(Of cGridLine)
-                                        For x As Integer = 0 To myNumCLines - 1
-                                            Dim mGL As New cGridLine
+                                        For x As Integer = 0 To myNumRLines - 1
                                             myXGridLines.Add(New cGridLine(myRGridIDs(x), myRadii(x), myRGridVisible(x), myRLineBubble(x)))
                                         Next
 
                                         For x As Integer = 0 To myNumTLines - 1
-                                            Dim mGL As New cGridLine
                                             myYGridLines.Add(New cGridLine(myCGridIDs(x), myAngles(x), myCGridVisible(x), myCLineBubble(x)))
                                         Next
 
-                                        Dim mCGrid As New cGridSystem With {.Name = stringName(i), .X = myX, .Y = myY, .Rz = myRz, .Bs = myBsm, .XGrd = myXGridLines, .YGrd = myYGridLines, .GridType = eGridSystemType.Cylindrical}
+                                        Dim mCGrid As New cGridSystem With {.Name = stringName(i), .X = myX, .Y = myY, .Rz = myRz, .Bs = myBubbleSize, .XGrd = myXGridLines, .YGrd = myYGridLines, .GridType = eGridSystemType.Cylindrical}
                                         myModal.GridSystems.Add(mCGrid)
                                     End If
 
@@ -299,41 +296,39 @@ Public Class ETABSHandler
                                     Dim myYGridVisible() As Boolean = New Boolean(0) {}
                                     Dim myXGridBubble() As String = New String(0) {}
                                     Dim myYGridBubble() As String = New String(0) {}
-                                    Dim myXYZIsVisible As Boolean = False
-                                    Dim myXBubble As String = String.Empty
-                                    Dim myYBubble As String = String.Empty
-                                    Dim myZBubble As Double = 0.0
-                                    Dim myNumSGridLines As Integer = 0
-                                    Dim myNumZGridLines As Integer = 0
-                                    Dim mySGridIDs() As String = New String(0) {}
-                                    Dim myZGridCords() As Double = New Double(0) {}
+                                    Dim myStoryRangeIsDefault As Boolean = False
+                                    Dim myTopStory As String = String.Empty
+                                    Dim myBottomStory As String = String.Empty
+                                    Dim myBubbleSize As Double = 0.0
+                                    Dim myGridColor As Integer = 0
+                                    Dim myNumGenLines As Integer = 0
+                                    Dim myGenGridIDs() As String = New String(0) {}
+                                    Dim myGenX1Cords() As Double = New Double(0) {}
                                     Dim myGenY1Cords() As Double = New Double(0) {}
-                                    Dim mySGridCords() As Double = New Double(0) {}
+                                    Dim myGenX2Cords() As Double = New Double(0) {}
                                     Dim myGenY2Cords() As Double = New Double(0) {}
-                                    Dim myZGridVisible() As Boolean = New Boolean(0) {}
-                                    Dim mySGridBubble() As String = New String(0) {}
+                                    Dim myGenVisible() As Boolean = New Boolean(0) {}
+                                    Dim myGenBubble() As String = New String(0) {}
 
 
-                                    If SapModel.GridSys.GetGridSysCartesian(stringName(i), myX, myY, myRz, myXYZIsVisible, myXBubble, myYBubble, myZBubble, myNumSGridLines, myNumXGridLines, myXGridIDs, myXGridCords, myXGridVisible, myXGridBubble, myNumYGridLines, myYGridIDs, myYGridCords, myYGridVisible, myYGridBubble, myNumZGridLines, mySGridIDs, myZGridCords, myGenY1Cords, mySGridCords, myGenY2Cords, myZGridVisible, mySGridBubble) = 0 Then
+                                    If SapModel.GridSys.GetGridSysCartesian(stringName(i), myX, myY, myRz, myStoryRangeIsDefault, myTopStory, myBottomStory, myBubbleSize, myGridColor, myNumXGridLines, myXGridIDs, myXGridCords, myXGridVisible, myXGridBubble, myNumYGridLines, myYGridIDs, myYGridCords, myYGridVisible, myYGridBubble, myNumGenLines, myGenGridIDs, myGenX1Cords, myGenY1Cords, myGenX2Cords, myGenY2Cords, myGenVisible, myGenBubble) = 0 Then
                                         Dim myXGridLines, myYGridLines As New List(Of cGridLine)
                                         Dim myGGridSys As cGeneralGrid = Nothing
                                         For x As Integer = 0 To myNumXGridLines - 1
-                                            Dim mGL As New cGridLine
                                             myXGridLines.Add(New cGridLine(myXGridIDs(x), myXGridCords(x), myXGridVisible(x), myXGridBubble(x)))
                                         Next
 
                                         For x As Integer = 0 To myNumYGridLines - 1
-                                            Dim mGL As New cGridLine
                                             myYGridLines.Add(New cGridLine(myYGridIDs(x), myYGridCords(x), myYGridVisible(x), myYGridBubble(x)))
                                         Next
 
                                         ' A general grid is attached only when the call reports
                                         ' general grid lines. Otherwise GeneralGrid stays Nothing.
-                                        If myNumZGridLines > 0 Then
-                                            myGGridSys = New cGeneralGrid(mySGridIDs.ToList(), myZGridCords.ToList(), mySGridCords.ToList(), myGenY1Cords.ToList, myGenY2Cords.ToList, mySGridBubble.ToList)
+                                        If myNumGenLines > 0 Then
+                                            myGGridSys = New cGeneralGrid(myGenGridIDs.ToList(), myGenX1Cords.ToList(), myGenX2Cords.ToList(), myGenY1Cords.ToList, myGenY2Cords.ToList, myGenBubble.ToList)
                                         End If
 
-                                        Dim mCGrid As New cGridSystem With {.Name = stringName(i), .X = myX, .Y = myY, .Rz = myRz, .Bs = myZBubble, .XGrd = myXGridLines, .YGrd = myYGridLines, .GeneralGrid = myGGridSys, .GridType = eGridSystemType.Cartesian}
+                                        Dim mCGrid As New cGridSystem With {.Name = stringName(i), .X = myX, .Y = myY, .Rz = myRz, .Bs = myBubbleSize, .XGrd = myXGridLines, .YGrd = myYGridLines, .GeneralGrid = myGGridSys, .GridType = eGridSystemType.Cartesian}
                                         myModal.GridSystems.Add(mCGrid)
 
                                     End If
@@ -492,7 +487,6 @@ Public Class ETABSHandler
             Dim PosX As Double = 0.0
             Dim PosY As Double = 0.0
             Dim PosZ As Double = 0.0
-            sName = String.Empty
             sName = stringName(i)
 
 
@@ -543,7 +537,7 @@ Public Class ETABSHandler
         Dim NumberNames As Integer = 0
         Dim stringName() As String = Nothing
         Dim Sect() As String = Nothing
-        Dim pName() As String = Nothing
+        Dim StoryName() As String = Nothing
         Dim point1Name() As String = Nothing
         Dim point2Name() As String = Nothing
         Dim point1X() As Double = Nothing
@@ -560,7 +554,7 @@ Public Class ETABSHandler
         Dim Point1OffsetZ() As Double = Nothing
         Dim Point2OffsetZ() As Double = Nothing
         Dim cardinalPoint() As Integer = Nothing
-        Dim ItemType As String = "Global"
+        Dim CSys As String = "Global"
 
         xAppViewer.Logger.WriteLog(xMessages.ExtractingFrames, eLogType.Info, True, True)
 
@@ -571,13 +565,13 @@ Public Class ETABSHandler
             myModal.Frames.Clear()
 
             ' A return of 0 means success. Any other return becomes a CricalError.
-            If SapModel.FrameObj.GetAllFrames(NumberNames, stringName, Sect, pName, point1Name, point2Name, point1X, point1Y, point1Z, point2X, point2Y, point2Z, point1BearingAngle, Point1OffsetX, Point2OffsetX, Point1OffsetY, Point2OffsetY, Point1OffsetZ, Point2OffsetZ, cardinalPoint, ItemType) = 0 Then
+            If SapModel.FrameObj.GetAllFrames(NumberNames, stringName, Sect, StoryName, point1Name, point2Name, point1X, point1Y, point1Z, point2X, point2Y, point2Z, point1BearingAngle, Point1OffsetX, Point2OffsetX, Point1OffsetY, Point2OffsetY, Point1OffsetZ, Point2OffsetZ, cardinalPoint, CSys) = 0 Then
                 myModelStats.NoOfFrames = NumberNames
 
 
                 For fi As Integer = 0 To NumberNames - 1
                     xAppViewer.Logger.WriteLog($"{fi} out of {NumberNames} frames extracted.", eLogType.Info, True, False)
-                    Dim sectName As String = String.Empty
+                    Dim SAuto As String = String.Empty
                     Dim frmName As String = stringName(fi).Trim
                     Dim pt1 As New cPoint(point1Name(fi), point1X(fi), point1Y(fi), point1Z(fi))
                     Dim pt2 As New cPoint(point2Name(fi), point2X(fi), point2Y(fi), point2Z(fi))
@@ -617,9 +611,9 @@ Public Class ETABSHandler
                         ' a string. FrameSections must only ever be appended to after this point,
                         ' or those indexes stop matching.
                         frm = New cFrameObject(frmName, prpIndex.ToString, pt1, pt2, point1BearingAngle(fi))
-                        SapModel.FrameObj.GetSection(frmName, Sect(fi), sectName)
+                        SapModel.FrameObj.GetSection(frmName, Sect(fi), SAuto)
                         frm.SetInsertionPoints(point1InsertionPoint, point2InsertionPoint, cardinalPoint(fi))
-                        frm.SN = pName(fi)
+                        frm.SN = StoryName(fi)
                         myModal.Frames.Add(frm)
 
                         If xAppViewer.ProgressBar.Cancel Then
@@ -662,12 +656,11 @@ Public Class ETABSHandler
         If SapModel.PropArea.GetNameList(NumberNames, stringName) = 0 Then
             Dim myDeckType As eDeckType
             Dim myShellType As eShellType
-            Dim myInclude As String = String.Empty
-            Dim myThickness As Double
-            Dim myBehaviour As Integer
             Dim myMatProp As String = String.Empty
-            Dim myColor As String = String.Empty
+            Dim myThickness As Double
+            Dim myColor As Integer
             Dim myNotes As String = String.Empty
+            Dim myGUID As String = String.Empty
             Dim myWallpropType As eWallPropType
             Dim mySlabType As eSlabType
             Dim myModelingtype As Integer = 0
@@ -677,17 +670,17 @@ Public Class ETABSHandler
 
                 mAreaProp.N = stringName(ai)
 
-                If SapModel.PropArea.GetDeck(stringName(ai), myDeckType, myShellType, myInclude, myThickness, myBehaviour, myMatProp, myColor) = eReturnStatus.SUCCESSFUL Then
+                If SapModel.PropArea.GetDeck(stringName(ai), myDeckType, myShellType, myMatProp, myThickness, myColor, myNotes, myGUID) = eReturnStatus.SUCCESSFUL Then
                     mAreaProp.T = myThickness
                     myModal.PropAreas.Add(mAreaProp)
                 End If
 
-                If SapModel.PropArea.GetWall(stringName(ai), myWallpropType, myShellType, myInclude, myThickness, myBehaviour, myMatProp, myColor) = eReturnStatus.SUCCESSFUL Then
+                If SapModel.PropArea.GetWall(stringName(ai), myWallpropType, myShellType, myMatProp, myThickness, myColor, myNotes, myGUID) = eReturnStatus.SUCCESSFUL Then
                     mAreaProp.T = myThickness
                     myModal.PropAreas.Add(mAreaProp)
                 End If
 
-                If SapModel.PropArea.GetSlab(stringName(ai), mySlabType, myShellType, myInclude, myThickness, myBehaviour, myMatProp, myColor) = eReturnStatus.SUCCESSFUL Then
+                If SapModel.PropArea.GetSlab(stringName(ai), mySlabType, myShellType, myMatProp, myThickness, myColor, myNotes, myGUID) = eReturnStatus.SUCCESSFUL Then
                     mAreaProp.T = myThickness
                     myModal.PropAreas.Add(mAreaProp)
                 End If
@@ -768,20 +761,20 @@ Public Class ETABSHandler
 
         myLoads = New cLoads
 
-        Dim myStinter As Integer = 0
-        Dim myStname() As String = Nothing
-        Dim myFname() As String = Nothing
-        Dim myIstep() As Integer = Nothing
+        Dim myNumberItems As Integer = 0
+        Dim myItemName() As String = Nothing
         Dim myLoadPat() As String = Nothing
-        Dim myItype() As Integer = Nothing
+        Dim myLoadType() As Integer = Nothing
+        Dim myCSys() As String = Nothing
+        Dim myDir() As Integer = Nothing
+        Dim myRD1() As Double = Nothing
+        Dim myRD2() As Double = Nothing
         Dim myDist1() As Double = Nothing
         Dim myDist2() As Double = Nothing
-        Dim myLoad1() As Double = Nothing
-        Dim myLoad2() As Double = Nothing
-        Dim myRd1() As Double = Nothing
-        Dim myRd2() As Double = Nothing
-        Dim myTemp() As String = Nothing
-        Dim myValue() As Integer = Nothing
+        Dim myVal1() As Double = Nothing
+        Dim myVal2() As Double = Nothing
+        Dim myPatternName() As String = Nothing
+        Dim myLCStep() As Integer = Nothing
         Dim myU1() As Double = Nothing
         Dim myU2() As Double = Nothing
         Dim myU3() As Double = Nothing
@@ -796,10 +789,10 @@ Public Class ETABSHandler
 
             ' The same output arrays are reused by every load query below, and each call
             ' overwrites them.
-            If SapModel.FrameObj.GetLoadDistributed("ALL", myStinter, myStname, myFname, myIstep, myLoadPat, myItype, myDist1, myDist2, myLoad1, myLoad2, myRd1, myRd2, eItemType.Group) <> 1 Then
+            If SapModel.FrameObj.GetLoadDistributed("ALL", myNumberItems, myItemName, myLoadPat, myLoadType, myCSys, myDir, myRD1, myRD2, myDist1, myDist2, myVal1, myVal2, eItemType.Group) <> 1 Then
 
-                For i As Integer = 0 To myStinter - 1
-                    Dim loadData As New cDistributedLoad(myStname(i), myFname(i), myIstep(i), myItype(i), myDist1(i), myDist2(i), myLoad1(i), myLoad2(i), myRd1(i), myRd2(i))
+                For i As Integer = 0 To myNumberItems - 1
+                    Dim loadData As New cDistributedLoad(myItemName(i), myLoadPat(i), myLoadType(i), myDir(i), myRD1(i), myRD2(i), myDist1(i), myDist2(i), myVal1(i), myVal2(i))
                     myLoads.FrameDistributedLoads.Add(loadData)
                 Next
 
@@ -812,11 +805,11 @@ Public Class ETABSHandler
 
         If inUploadOption.FrameLoadPoint Then
 
-            If SapModel.FrameObj.GetLoadPoint("ALL", myStinter, myStname, myFname, myIstep, myLoadPat, myItype, myDist1, myLoad1, myRd1, eItemType.Group) <> 1 Then
+            If SapModel.FrameObj.GetLoadPoint("ALL", myNumberItems, myItemName, myLoadPat, myLoadType, myCSys, myDir, myRD1, myDist1, myVal1, eItemType.Group) <> 1 Then
 
                 myLoads.FramePointLoads = New List(Of cPointLoad)
-                For i As Integer = 0 To myStinter - 1
-                    Dim loadData As New cPointLoad(myStname(i), myFname(i), myIstep(i), myItype(i), myDist1(i), myLoad1(i), myRd1(i))
+                For i As Integer = 0 To myNumberItems - 1
+                    Dim loadData As New cPointLoad(myItemName(i), myLoadPat(i), myLoadType(i), myDir(i), myRD1(i), myDist1(i), myVal1(i))
                     myLoads.FramePointLoads.Add(loadData)
                 Next
 
@@ -829,11 +822,11 @@ Public Class ETABSHandler
         End If
 
         If inUploadOption.FrameLoadTemp Then
-            If SapModel.FrameObj.GetLoadTemperature("ALL", myStinter, myStname, myFname, myIstep, myRd1, myTemp, eItemType.Group) <> 1 Then
+            If SapModel.FrameObj.GetLoadTemperature("ALL", myNumberItems, myItemName, myLoadPat, myLoadType, myVal1, myPatternName, eItemType.Group) <> 1 Then
 
                 myLoads.FrameTemperatureLoads = New List(Of cTemperatureLoad)
-                For i As Integer = 0 To myStinter - 1
-                    Dim loadData As New cTemperatureLoad(myStname(i), myFname(i), myIstep(i), myRd1(i), myTemp(i))
+                For i As Integer = 0 To myNumberItems - 1
+                    Dim loadData As New cTemperatureLoad(myItemName(i), myLoadPat(i), myLoadType(i), myVal1(i), myPatternName(i))
                     myLoads.FrameTemperatureLoads.Add(loadData)
                 Next
 
@@ -847,12 +840,12 @@ Public Class ETABSHandler
 
         If inUploadOption.PointLoadDips Then
 
-            If SapModel.PointObj.GetLoadDispl("ALL", myStinter, myStname, myFname, myValue, myLoadPat, myU1, myU2, myU3, myR1, myR2, myR3, eItemType.Group) <> 1 Then
+            If SapModel.PointObj.GetLoadDispl("ALL", myNumberItems, myItemName, myLoadPat, myLCStep, myCSys, myU1, myU2, myU3, myR1, myR2, myR3, eItemType.Group) <> 1 Then
 
                 myLoads.PointDispLoads = New List(Of cPointDisplacementLoad)
-                For i As Integer = 0 To myStinter - 1
+                For i As Integer = 0 To myNumberItems - 1
 
-                    Dim loadData As New cPointDisplacementLoad(myStname(i), myFname(i), myValue(i), myU1(i), myU2(i), myU3(i), myR1(i), myR2(i), myR3(i))
+                    Dim loadData As New cPointDisplacementLoad(myItemName(i), myLoadPat(i), myLCStep(i), myU1(i), myU2(i), myU3(i), myR1(i), myR2(i), myR3(i))
                     myLoads.PointDispLoads.Add(loadData)
                 Next
 
@@ -880,10 +873,10 @@ Public Class ETABSHandler
         Dim myU As Double = 0.0
         Dim myA As Double = 0.0
         Dim myG As Double = 0.0
-        Dim myfy As Double = 0.0
-        Dim myfu As Double = 0.0
+        Dim myW As Double = 0.0
+        Dim myM As Double = 0.0
         Dim myMatType As eMatType = eMatType.Steel
-        Dim myColor As Integer = 0
+        Dim mySymType As Integer = 0
         Dim myNotes As String = String.Empty
         Dim myGUID As String = String.Empty
 
@@ -894,16 +887,16 @@ Public Class ETABSHandler
                 For i As Integer = 0 To NumberNames - 1
                     ' The temperature argument is 0.0 for both queries.
                     If Not SapModel.PropMaterial.GetMPIsotropic(myMatName(i), myE, myU, myA, myG, 0.0) = eReturnStatus.SUCCESSFUL Then Continue For
-                    If Not SapModel.PropMaterial.GetWeightAndMass(myMatName(i), myfy, myfu, 0.0) = eReturnStatus.SUCCESSFUL Then Continue For
-                    If Not SapModel.PropMaterial.GetTypeOAPI(myMatName(i), myMatType, myColor) = eReturnStatus.SUCCESSFUL Then Continue For
-                    Dim mat As New cMaterial(myMatName(i), myMatType.ToString, myE, myU, myA, myG, myfy, myfu)
+                    If Not SapModel.PropMaterial.GetWeightAndMass(myMatName(i), myW, myM, 0.0) = eReturnStatus.SUCCESSFUL Then Continue For
+                    If Not SapModel.PropMaterial.GetTypeOAPI(myMatName(i), myMatType, mySymType) = eReturnStatus.SUCCESSFUL Then Continue For
+                    Dim mat As New cMaterial(myMatName(i), myMatType.ToString, myE, myU, myA, myG, myW, myM)
 
                     myModal.Materials.Add(mat)
                 Next
             End If
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
-            tMsg.AddMessage($"Failed to extract material data.", eMessageType.Warning)
+            tMsg.AddMessage("Failed to extract material data.", eMessageType.Warning)
         End Try
 
     End Sub
@@ -975,7 +968,7 @@ Public Class ETABSHandler
         Dim oR2(0) As Double
         Dim oR3(0) As Double
 
-        Dim myModeStartNumber As Integer
+        Dim myMaxStepNum As Integer
 
         Dim NumberResults As Integer = 0
         Dim Obj() As String = Nothing
@@ -989,25 +982,21 @@ Public Class ETABSHandler
         Dim R1() As Double = Nothing
         Dim R2() As Double = Nothing
         Dim R3() As Double = Nothing
-        myModeStartNumber = 12
+        myMaxStepNum = 12
         Dim ieItemTypeObj As eItemTypeElm = eItemTypeElm.GroupElm
         Dim mAppEnder As String = ","
         ' Results for each load case go into that case's own folder. The file name is fixed, so a
         ' rerun overwrites the previous output.
-        Dim myResultDir As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "JointDisplacement.txt"
+        Dim myResultFile As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "JointDisplacement.txt"
 
 
         ' Every write below appends, so an earlier file for this case has to be removed first.
         ' Otherwise the new array would be concatenated onto the old one.
-        If IO.File.Exists(myResultDir) Then
-
-            If IO.File.Exists(myResultDir) Then
-                IO.File.Delete(myResultDir)
-            End If
-
+        If IO.File.Exists(myResultFile) Then
+            IO.File.Delete(myResultFile)
         End If
 
-        My.Computer.FileSystem.WriteAllText(myResultDir, "[", True)
+        My.Computer.FileSystem.WriteAllText(myResultFile, "[", True)
         Dim pCount As Integer = 0
         Dim results2Save As List(Of cJointDisplacement) = New List(Of cJointDisplacement)
         ' Both mode bounds are zero and the final flag is True, so every mode is included in the
@@ -1018,7 +1007,7 @@ Public Class ETABSHandler
 
             ' Only rows with step number up to 12 are written. Other rows are skipped and never
             ' reach the file.
-            If StepNum(i) <= myModeStartNumber Then
+            If StepNum(i) <= myMaxStepNum Then
 
                 Dim myDisplacement As New cJointDisplacement With {.Obj = Obj(i), .Elm = Elm(i), .LoadCase = LoadCase(i), .LoadType = inLoadPatternType.ToString, .StepType = StepType(i), .StepNum = StepNum(i),
                                                                     .U1 = cCommon.FormatValue(U1(i), 5), .U2 = cCommon.FormatValue(U2(i), 5), .U3 = cCommon.FormatValue(U3(i), 5), .R1 = cCommon.FormatValue(R1(i), 5), .R2 = cCommon.FormatValue(R2(i), 5), .R3 = cCommon.FormatValue(R3(i), 5)}
@@ -1038,7 +1027,7 @@ Public Class ETABSHandler
                     ' The brackets from ConvertToJson are removed so each batch becomes a
                     ' comma-separated run inside the one array written around the whole file.
                     mJson = mJson.Replace("[", "").Replace("]", "") & mAppEnder
-                    My.Computer.FileSystem.WriteAllText(myResultDir, mJson, True)
+                    My.Computer.FileSystem.WriteAllText(myResultFile, mJson, True)
                     results2Save.Clear()
                 End If
 
@@ -1056,14 +1045,14 @@ Public Class ETABSHandler
         If results2Save.Count > 0 Then
             Dim mJson = cCommon.ConvertToJson(results2Save)
             mJson = mJson.Replace("[", "").Replace("]", "")
-            My.Computer.FileSystem.WriteAllText(myResultDir, mJson, True)
+            My.Computer.FileSystem.WriteAllText(myResultFile, mJson, True)
             results2Save.Clear()
         End If
 
         ' The file is closed as an array and then handed to CompressFile, which takes the ".txt"
         ' extension here.
-        My.Computer.FileSystem.WriteAllText(myResultDir, "]", True)
-        cResultsIO.CompressFile(myResultDir, True, ".txt")
+        My.Computer.FileSystem.WriteAllText(myResultFile, "]", True)
+        cResultsIO.CompressFile(myResultFile, True, ".txt")
     End Sub
 
     ''' <summary>
@@ -1083,7 +1072,7 @@ Public Class ETABSHandler
         Dim oR2(0) As Double
         Dim oR3(0) As Double
 
-        Dim myModeStartNumber As Integer
+        Dim myMaxStepNum As Integer
 
         Dim NumberResults As Integer = 0
         Dim Obj() As String = Nothing
@@ -1097,21 +1086,17 @@ Public Class ETABSHandler
         Dim R1() As Double = Nothing
         Dim R2() As Double = Nothing
         Dim R3() As Double = Nothing
-        myModeStartNumber = 12
+        myMaxStepNum = 12
         Dim ieItemTypeObj As eItemTypeElm = eItemTypeElm.GroupElm
         Dim mAppEnder As String = ","
-        Dim myResultDir As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "JointDisplacement.txt"
+        Dim myResultFile As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "JointDisplacement.txt"
 
 
-        If IO.File.Exists(myResultDir) Then
-
-            If IO.File.Exists(myResultDir) Then
-                IO.File.Delete(myResultDir)
-            End If
-
+        If IO.File.Exists(myResultFile) Then
+            IO.File.Delete(myResultFile)
         End If
 
-        My.Computer.FileSystem.WriteAllText(myResultDir, "[", True)
+        My.Computer.FileSystem.WriteAllText(myResultFile, "[", True)
         Dim pCount As Integer = 0
         Dim results2Save As List(Of cJointDisplacement) = New List(Of cJointDisplacement)
         inSapModel.Results.Setup.SetOptionModeShape(0, 0, True)
@@ -1119,7 +1104,7 @@ Public Class ETABSHandler
 
         For i As Integer = 0 To NumberResults - 1
 
-            If StepNum(i) <= myModeStartNumber Then
+            If StepNum(i) <= myMaxStepNum Then
 
                 Dim myDisplacement As New cJointDisplacement With {.Obj = Obj(i), .Elm = Elm(i), .LoadCase = LoadCase(i), .LoadType = inLoadPatternType.ToString, .StepType = StepType(i), .StepNum = StepNum(i),
                                                                     .U1 = cCommon.FormatValue(U1(i), 5), .U2 = cCommon.FormatValue(U2(i), 5), .U3 = cCommon.FormatValue(U3(i), 5), .R1 = cCommon.FormatValue(R1(i), 5), .R2 = cCommon.FormatValue(R2(i), 5), .R3 = cCommon.FormatValue(R3(i), 5)}
@@ -1133,7 +1118,7 @@ Public Class ETABSHandler
                 If results2Save.Count > 500 Or mAppEnder = "" Then
                     Dim mJson = cCommon.ConvertToJson(results2Save)
                     mJson = mJson.Replace("[", "").Replace("]", "") & mAppEnder
-                    My.Computer.FileSystem.WriteAllText(myResultDir, mJson, True)
+                    My.Computer.FileSystem.WriteAllText(myResultFile, mJson, True)
                     results2Save.Clear()
                 End If
 
@@ -1148,12 +1133,12 @@ Public Class ETABSHandler
         If results2Save.Count > 0 Then
             Dim mJson = cCommon.ConvertToJson(results2Save)
             mJson = mJson.Replace("[", "").Replace("]", "")
-            My.Computer.FileSystem.WriteAllText(myResultDir, mJson, True)
+            My.Computer.FileSystem.WriteAllText(myResultFile, mJson, True)
             results2Save.Clear()
         End If
 
-        My.Computer.FileSystem.WriteAllText(myResultDir, "]", True)
-        cResultsIO.CompressFile(myResultDir, True, ".txt")
+        My.Computer.FileSystem.WriteAllText(myResultFile, "]", True)
+        cResultsIO.CompressFile(myResultFile, True, ".txt")
     End Sub
 
     ''' <summary>
@@ -1173,7 +1158,7 @@ Public Class ETABSHandler
         Dim oR2(0) As Double
         Dim oR3(0) As Double
 
-        Dim myModeStartNumber As Integer
+        Dim myMaxStepNum As Integer
 
         Dim NumberResults As Integer = 0
         Dim Obj() As String = Nothing
@@ -1187,7 +1172,7 @@ Public Class ETABSHandler
         Dim R1() As Double = Nothing
         Dim R2() As Double = Nothing
         Dim R3() As Double = Nothing
-        myModeStartNumber = 12
+        myMaxStepNum = 12
         Dim ieItemTypeObj As eItemTypeElm = eItemTypeElm.GroupElm
         Dim listOfLoadCases As List(Of String) = New List(Of String)
 
@@ -1205,7 +1190,6 @@ Public Class ETABSHandler
             modeNum = mNaturalPeriod.Count
         End If
         For x As Integer = 1 To modeNum
-            Dim mi As Integer = x
             Dim mAppEnder As String = ","
             ' Each mode is written to ModeShapes\<mode>.txt under the case's results folder. The
             ' folder is created on first use.
@@ -1215,11 +1199,7 @@ Public Class ETABSHandler
             End If
             myResultDir = myResultDir & x.ToString & ".txt"
             If IO.File.Exists(myResultDir) Then
-
-                If IO.File.Exists(myResultDir) Then
-                    IO.File.Delete(myResultDir)
-                End If
-
+                IO.File.Delete(myResultDir)
             End If
 
             My.Computer.FileSystem.WriteAllText(myResultDir, "[", True)
@@ -1236,7 +1216,7 @@ Public Class ETABSHandler
             R1 = Nothing
             R2 = Nothing
             R3 = Nothing
-            myModeStartNumber = 12
+            myMaxStepNum = 12
             Dim results2Save As List(Of cJointDisplacement) = New List(Of cJointDisplacement)
             ' The first and last mode are both x, so each JointDispl call returns only mode x.
             ' That is why every mode gets its own file.
@@ -1244,10 +1224,10 @@ Public Class ETABSHandler
             inSapModel.Results.JointDispl("ALL", ieItemTypeObj, NumberResults, Obj, Elm, LoadCase, StepType, StepNum, U1, U2, U3, R1, R2, R3)
             ' Mode x takes its period from the x-th entry of the filtered ModalPeriod list, and
             ' every displacement row of that file carries it.
-            Dim mPeriod As cModeShape = mNaturalPeriod.Item(mi - 1)
+            Dim mPeriod As cModeShape = mNaturalPeriod.Item(x - 1)
             For i As Integer = 0 To NumberResults - 1
 
-                If StepNum(i) <= myModeStartNumber Then
+                If StepNum(i) <= myMaxStepNum Then
 
                     ' Mode shape displacements are scaled by 1e9 and rounded to one decimal, so
                     ' 3.14e-9 is stored as 3.1. Any magnitude below about 5e-11 is stored as 0.
@@ -1475,13 +1455,13 @@ Public Class ETABSHandler
         Dim oPropType As eFramePropType = eFramePropType.Variable
         Dim FileName As String = String.Empty
         Dim MatProp As String = String.Empty
-        Dim paramA As Double = 0.0
-        Dim paramB As Double = 0.0
-        Dim paramC As Double = 0.0
-        Dim paramD As Double = 0.0
-        Dim tempA As Integer = 0
-        Dim tempB As String = String.Empty
-        Dim tempC As String = String.Empty
+        Dim T3 As Double = 0.0
+        Dim T2 As Double = 0.0
+        Dim Tf As Double = 0.0
+        Dim Tw As Double = 0.0
+        Dim myColor As Integer = 0
+        Dim myNotes As String = String.Empty
+        Dim myGUID As String = String.Empty
         Dim tempD As Double = 0.0
         Dim tempE As Double = 0.0
         Dim tempValueA As Double = 0.0
@@ -1490,97 +1470,97 @@ Public Class ETABSHandler
 
         SapModel.PropFrame.GetTypeOAPI(inSectionName, oPropType)
         'e.g in the format of (b x h) 0.8m x 1.2m
-        ' A as height
-        ' B as Width
+        ' T3 as height
+        ' T2 as Width
         Select Case oPropType
             Case eFramePropType.Channel
                 outFrameSection = New cPropFrameXS
-                SapModel.PropFrame.GetChannel(inSectionName, FileName, MatProp, paramA, paramB, paramC, paramD, tempA, tempB, tempC)
-                outFrameSection.H = paramA
-                outFrameSection.BF = paramB
-                outFrameSection.TF = paramC
-                outFrameSection.TW = paramD
+                SapModel.PropFrame.GetChannel(inSectionName, FileName, MatProp, T3, T2, Tf, Tw, myColor, myNotes, myGUID)
+                outFrameSection.H = T3
+                outFrameSection.BF = T2
+                outFrameSection.TF = Tf
+                outFrameSection.TW = Tw
                 outFrameSection.ST = eSectionTypes.Channel
                 outFrameSection.Mat = MatProp
             Case eFramePropType.I
                 outFrameSection = New cPropFrameXS
-                SapModel.PropFrame.GetISection(inSectionName, FileName, MatProp, paramA, paramB, paramC, paramD, tempValueA, tempValueB, tempA, tempB, tempC)
-                outFrameSection.H = paramA
-                outFrameSection.BF = paramB
-                outFrameSection.TF = paramC
-                outFrameSection.TW = paramD
+                SapModel.PropFrame.GetISection(inSectionName, FileName, MatProp, T3, T2, Tf, Tw, tempValueA, tempValueB, myColor, myNotes, myGUID)
+                outFrameSection.H = T3
+                outFrameSection.BF = T2
+                outFrameSection.TF = Tf
+                outFrameSection.TW = Tw
                 outFrameSection.ST = eSectionTypes.I
                 outFrameSection.Mat = MatProp
 
             Case eFramePropType.T
-                If SapModel.PropFrame.GetTee(inSectionName, FileName, MatProp, paramA, paramB, paramC, paramD, tempA, tempB, tempC) <> 1 Then
-                    outFrameSection.H = paramA
-                    outFrameSection.BF = paramB
-                    outFrameSection.TF = paramC
-                    outFrameSection.TW = paramD
+                If SapModel.PropFrame.GetTee(inSectionName, FileName, MatProp, T3, T2, Tf, Tw, myColor, myNotes, myGUID) <> 1 Then
+                    outFrameSection.H = T3
+                    outFrameSection.BF = T2
+                    outFrameSection.TF = Tf
+                    outFrameSection.TW = Tw
                     outFrameSection.ST = eSectionTypes.T
                     outFrameSection.Mat = MatProp
                 End If
 
             Case eFramePropType.Rectangular
                 outFrameSection = New cPropFrameXS
-                SapModel.PropFrame.GetRectangle(inSectionName, FileName, MatProp, paramA, paramB, tempA, tempB, tempC)
-                outFrameSection.H = paramA
-                outFrameSection.BF = paramB
+                SapModel.PropFrame.GetRectangle(inSectionName, FileName, MatProp, T3, T2, myColor, myNotes, myGUID)
+                outFrameSection.H = T3
+                outFrameSection.BF = T2
                 outFrameSection.ST = eSectionTypes.Rectangular
                 outFrameSection.Mat = MatProp
             Case eFramePropType.Pipe
                 outFrameSection = New cPropFrameXS
-                SapModel.PropFrame.GetPipe(inSectionName, FileName, MatProp, paramA, paramD, tempA, tempB, tempC)
-                outFrameSection.H = paramA
-                outFrameSection.TW = paramD
+                SapModel.PropFrame.GetPipe(inSectionName, FileName, MatProp, T3, Tw, myColor, myNotes, myGUID)
+                outFrameSection.H = T3
+                outFrameSection.TW = Tw
                 outFrameSection.ST = eSectionTypes.Pipe
                 outFrameSection.Mat = MatProp
 
             Case eFramePropType.Circle
                 outFrameSection = New cPropFrameXS
-                SapModel.PropFrame.GetCircle(inSectionName, FileName, MatProp, paramA, tempA, tempB, tempC)
-                outFrameSection.H = paramA
+                SapModel.PropFrame.GetCircle(inSectionName, FileName, MatProp, T3, myColor, myNotes, myGUID)
+                outFrameSection.H = T3
                 outFrameSection.ST = eSectionTypes.Circle
                 outFrameSection.Mat = MatProp
             Case eFramePropType.Angle
                 outFrameSection = New cPropFrameXS
-                SapModel.PropFrame.GetAngle(inSectionName, FileName, MatProp, paramA, paramB, paramC, paramD, tempA, tempB, tempC)
-                outFrameSection.H = paramA
-                outFrameSection.BF = paramB
-                outFrameSection.TF = paramC
-                outFrameSection.TW = paramD
+                SapModel.PropFrame.GetAngle(inSectionName, FileName, MatProp, T3, T2, Tf, Tw, myColor, myNotes, myGUID)
+                outFrameSection.H = T3
+                outFrameSection.BF = T2
+                outFrameSection.TF = Tf
+                outFrameSection.TW = Tw
                 outFrameSection.ST = eSectionTypes.Angle
                 outFrameSection.Mat = MatProp
             Case eFramePropType.Box
                 outFrameSection = New cPropFrameXS
-                SapModel.PropFrame.GetTube(inSectionName, FileName, MatProp, paramA, paramB, paramC, paramD, tempA, tempB, tempC)
-                outFrameSection.H = paramA
-                outFrameSection.BF = paramB
-                outFrameSection.TF = paramC
-                outFrameSection.TW = paramD
+                SapModel.PropFrame.GetTube(inSectionName, FileName, MatProp, T3, T2, Tf, Tw, myColor, myNotes, myGUID)
+                outFrameSection.H = T3
+                outFrameSection.BF = T2
+                outFrameSection.TF = Tf
+                outFrameSection.TW = Tw
                 outFrameSection.ST = eSectionTypes.Box
                 outFrameSection.Mat = MatProp
             Case eFramePropType.ConcreteTee
-                Dim nonPris As Boolean = False
+                Dim isTTBeam As Boolean = False
                 outFrameSection = New cPropFrameXS
-                SapModel.PropFrame.GetConcreteTee(inSectionName, FileName, MatProp, paramA, paramB, paramC, tempValueA, tempValueB, nonPris, tempA, tempB, tempC)
-                outFrameSection.H = paramA
-                outFrameSection.BF = paramB
-                outFrameSection.TF = paramC
+                SapModel.PropFrame.GetConcreteTee(inSectionName, FileName, MatProp, T3, T2, Tf, tempValueA, tempValueB, isTTBeam, myColor, myNotes, myGUID)
+                outFrameSection.H = T3
+                outFrameSection.BF = T2
+                outFrameSection.TF = Tf
                 outFrameSection.TwF = tempValueA
                 outFrameSection.TwT = tempValueB
                 outFrameSection.ST = eSectionTypes.ConcreteTee
                 outFrameSection.Mat = MatProp
             Case eFramePropType.Concrete_L
-                Dim nonPris, bends As Boolean
-                Dim tfAt As Double = 0.0
+                Dim mirrorAbout2, mirrorAbout3 As Boolean
+                Dim TwC As Double = 0.0
                 outFrameSection = New cPropFrameXS
-                SapModel.PropFrame.GetConcreteL(inSectionName, FileName, MatProp, paramA, paramB, paramC, tfAt, tempValueB, nonPris, bends, tempA, tempB, tempC)
-                outFrameSection.H = paramA
-                outFrameSection.BF = paramB
-                outFrameSection.TF = paramC
-                outFrameSection.TwC = tfAt
+                SapModel.PropFrame.GetConcreteL(inSectionName, FileName, MatProp, T3, T2, Tf, TwC, tempValueB, mirrorAbout2, mirrorAbout3, myColor, myNotes, myGUID)
+                outFrameSection.H = T3
+                outFrameSection.BF = T2
+                outFrameSection.TF = Tf
+                outFrameSection.TwC = TwC
                 outFrameSection.TwT = tempValueB
                 outFrameSection.ST = eSectionTypes.Concrete_L
                 outFrameSection.Mat = MatProp
@@ -1665,10 +1645,10 @@ Public Class ETABSHandler
                     Dim Selectedloadcase As String = xAppViewer.UploadOptions.SelectedLoadCases(I)
                     Dim LCase As cLoadCase = New cLoadCase
                     Dim mloadPatType As eLoadPatternType = Nothing
-                    Dim myStatus As Integer = 0
-                    Dim myStaticNonLinear As Integer
-                    Dim mFuncType As Integer
-                    If SapModel.LoadCases.GetTypeOAPI_1(Selectedloadcase, lcType, myStatus, mloadPatType, mFuncType, myStaticNonLinear) = eReturnStatus.SUCCESSFUL AndAlso (lcType = eLoadCaseType.LinearStatic Or lcType = eLoadCaseType.Modal) Then
+                    Dim mySubType As Integer = 0
+                    Dim myAuto As Integer
+                    Dim myDesignTypeOption As Integer
+                    If SapModel.LoadCases.GetTypeOAPI_1(Selectedloadcase, lcType, mySubType, mloadPatType, myDesignTypeOption, myAuto) = eReturnStatus.SUCCESSFUL AndAlso (lcType = eLoadCaseType.LinearStatic Or lcType = eLoadCaseType.Modal) Then
                         LCase.Name = Selectedloadcase
                         LCase.LoadCaseType = lcType.ToString()
                         LoadCases.Add(LCase)
@@ -1679,10 +1659,10 @@ Public Class ETABSHandler
                     ' first check if load case
 
                     Dim mLCaseType As eLoadCaseType
-                    Dim myStatus As Integer = 0
+                    Dim mySubType As Integer = 0
                     Dim mLoadPattern As eLoadPatternType = Nothing
-                    Dim myStaticNonLinear As Integer = 0
-                    Dim mFuncType As Integer = 0
+                    Dim myAuto As Integer = 0
+                    Dim myDesignTypeOption As Integer = 0
                     Dim mAllCases() As String = xAppViewer.UploadOptions.SelectedLoadCases.ToArray
 
                     ' Names starting with "~" are skipped, matching the rule GetUploadSetting uses
@@ -1690,7 +1670,7 @@ Public Class ETABSHandler
                     If Not mcurrentLoad.StartsWith("~") Then
                         ' change output options for each load case
                         SapModel.Results.Setup.DeselectAllCasesAndCombosForOutput()
-                        SapModel.LoadCases.GetTypeOAPI_1(mcurrentLoad, mLCaseType, myStatus, mLoadPattern, mFuncType, myStaticNonLinear)
+                        SapModel.LoadCases.GetTypeOAPI_1(mcurrentLoad, mLCaseType, mySubType, mLoadPattern, myDesignTypeOption, myAuto)
                         ' The selected name is expected to be one of AvailableLoadCases; this Find
                         ' is how combos are told apart from cases.
                         Dim mLoadCase As cLoadCaseDetail = xAppViewer.UploadOptions.AvailableLoadCases.Find(Function(LCase) LCase.Name.Equals(mcurrentLoad))
@@ -1711,7 +1691,7 @@ Public Class ETABSHandler
                         ' other selected case is skipped.
                         If mLoadCase.LoadCombo OrElse mLCaseType = eLoadCaseType.LinearStatic OrElse mLCaseType = eLoadCaseType.Modal Then
 
-                            xAppViewer.Logger.WriteLog($"Extracting results for {"load case"} {mcurrentLoad}...", eLogType.Info, True, False)
+                            xAppViewer.Logger.WriteLog($"{xMessages.ExtractResultForLoadCase} {mcurrentLoad}...", eLogType.Info, True, False)
 
                             ' Modal cases produce mode shapes only, never frame forces.
                             If xAppViewer.UploadOptions.FrameForces AndAlso mLCaseType <> eLoadCaseType.Modal Then
@@ -1780,13 +1760,13 @@ Public Class ETABSHandler
         Dim StepType() As String = Nothing
         Dim StepNum() As Double = Nothing
         Dim Period() As Double = Nothing
-        Dim modeShape() As Double = Nothing
-        Dim modeFreq() As Double = Nothing
-        Dim shapeFreq() As Double = Nothing
+        Dim Frequency() As Double = Nothing
+        Dim CircFreq() As Double = Nothing
+        Dim EigenValue() As Double = Nothing
         Dim outList As List(Of cModeShape) = New List(Of cModeShape)
-        If SapModel.Results.ModalPeriod(NumberResults, LoadCase, StepType, StepNum, Period, modeShape, modeFreq, shapeFreq) = 0 Then
+        If SapModel.Results.ModalPeriod(NumberResults, LoadCase, StepType, StepNum, Period, Frequency, CircFreq, EigenValue) = 0 Then
             For i As Integer = 0 To NumberResults - 1
-                Dim mPer As New cModeShape(LoadCase(i), StepType(i), StepNum(i), Period(i), modeShape(i), modeFreq(i), shapeFreq(i))
+                Dim mPer As New cModeShape(LoadCase(i), StepType(i), StepNum(i), Period(i), Frequency(i), CircFreq(i), EigenValue(i))
                 outList.Add(mPer)
             Next
         End If
@@ -1803,16 +1783,16 @@ Public Class ETABSHandler
 
         Dim NumberCases As Integer
         Dim lcType As eLoadCaseType
-        Dim myStatus As Integer
-        Dim myStaticNonLinear As Integer
-        Dim mFuncType As Integer
+        Dim mySubType As Integer
+        Dim myAuto As Integer
+        Dim myDesignTypeOption As Integer
         Dim Name() As String = Nothing
         Dim CaseStat() As Integer = Nothing
         Dim mloadPatType As eLoadPatternType = Nothing
 
-        myStatus = 0
-        myStaticNonLinear = 0
-        mFuncType = 0
+        mySubType = 0
+        myAuto = 0
+        myDesignTypeOption = 0
 
         xAppViewer.UploadOptions.AvailableLoadCases = New List(Of cLoadCaseDetail)
         If SapModel.Analyze.GetCaseStatus(NumberCases, Name, CaseStat) <> 1 Then
@@ -1827,7 +1807,7 @@ Public Class ETABSHandler
                     If l.Name.StartsWith("~") Then
                         Continue For
                     End If
-                    If SapModel.LoadCases.GetTypeOAPI_1(l.Name, lcType, myStatus, mloadPatType, mFuncType, myStaticNonLinear) = 0 AndAlso (lcType = eLoadCaseType.LinearStatic Or lcType = eLoadCaseType.Modal) Then
+                    If SapModel.LoadCases.GetTypeOAPI_1(l.Name, lcType, mySubType, mloadPatType, myDesignTypeOption, myAuto) = 0 AndAlso (lcType = eLoadCaseType.LinearStatic Or lcType = eLoadCaseType.Modal) Then
                         xAppViewer.UploadOptions.AvailableLoadCases.Add(l)
                     End If
                 End If
