@@ -189,8 +189,7 @@ Public Class ETABSHandlerV16
             xAppViewer.HandleException(rE.Message, rE, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
             ' The remoting error is replaced with one that carries the connection-failure message.
             ' The original exception, with its details, is logged just above.
-            rE = New System.Runtime.Remoting.RemotingException(xMessages.FailedToConnectETABS)
-            Throw rE
+            Throw New System.Runtime.Remoting.RemotingException(xMessages.FailedToConnectETABS)
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
             tMsg.AddMessage(xMessages.ErrorWhileProcessing, eMessageType.CricalError)
@@ -212,8 +211,8 @@ Public Class ETABSHandlerV16
 
             ' ETABS is closed on a separate thread so that this method returns without waiting for
             ' the application to exit.
-            Dim t2 As New Threading.Thread(AddressOf ThreadToCloseETABS)
-            t2.Start()
+            Dim mCloseThread As New Threading.Thread(AddressOf ThreadToCloseETABS)
+            mCloseThread.Start()
         End Try
 
 
@@ -250,104 +249,95 @@ Public Class ETABSHandlerV16
                             If (SapModel.GridSys.GetGridSysType(mGridName, mType) <> 1) Then
                                 Select Case mType
                                     Case "Cylindrical"
-                                        Dim gx As Double = 0.0
-                                        Dim gy As Double = 0.0
-                                        Dim gr As Double = 0.0
-                                        Dim gv As Boolean = False
-                                        Dim gn As String = String.Empty
-                                        Dim gvs As String = String.Empty
-                                        Dim gbs As Double = 0.0
-                                        Dim lr As Integer = 0
-                                        Dim lc As Integer = 0
+                                        Dim mXo As Double = 0.0
+                                        Dim mYo As Double = 0.0
+                                        Dim mRZ As Double = 0.0
+                                        Dim mStoryRangeIsDefault As Boolean = False
+                                        Dim mTopStory As String = String.Empty
+                                        Dim mBottomStory As String = String.Empty
+                                        Dim mBubbleSize As Double = 0.0
+                                        Dim mGridColor As Integer = 0
+                                        Dim mNumRLines As Integer = 0
                                         ' Single-element arrays are passed ByRef and are filled by
                                         ' GetGridSysCylindrical.
-                                        Dim arlg() As String = New String(0) {}
-                                        Dim ard() As Double = New Double(0) {}
-                                        Dim are() As Boolean = New Boolean(0) {}
-                                        Dim arid() As String = New String(0) {}
-                                        Dim cr As Integer = 0
-                                        Dim crlg() As String = New String(0) {}
-                                        Dim crd() As Double = New Double(0) {}
-                                        Dim cre() As Boolean = New Boolean(0) {}
-                                        Dim crid() As String = New String(0) {}
+                                        Dim mGridLineIDR() As String = New String(0) {}
+                                        Dim mOrdinateR() As Double = New Double(0) {}
+                                        Dim mVisibleR() As Boolean = New Boolean(0) {}
+                                        Dim mBubbleLocR() As String = New String(0) {}
+                                        Dim mNumTLines As Integer = 0
+                                        Dim mGridLineIDT() As String = New String(0) {}
+                                        Dim mOrdinateT() As Double = New Double(0) {}
+                                        Dim mVisibleT() As Boolean = New Boolean(0) {}
+                                        Dim mBubbleLocT() As String = New String(0) {}
 
-                                        If (SapModel.GridSys.GetGridSysCylindrical(mArrNames(mCtr), gx, gy, gr, gv, gn, gvs, gbs, lr, lc, arlg, ard, are, arid, cr, crlg, crd, cre, crid) = 0) Then
+                                        If (SapModel.GridSys.GetGridSysCylindrical(mArrNames(mCtr), mXo, mYo, mRZ, mStoryRangeIsDefault, mTopStory, mBottomStory, mBubbleSize, mGridColor, mNumRLines, mGridLineIDR, mOrdinateR, mVisibleR, mBubbleLocR, mNumTLines, mGridLineIDT, mOrdinateT, mVisibleT, mBubbleLocT) = 0) Then
                                             Dim mRadialgrid, mCirculargrid As New List(Of cGridLine)
 
-                                            For i As Integer = 0 To lc - 1
-                                                Dim mLine As New cGridLine
-                                                mLine = New cGridLine(arlg(i), ard(i), are(i), arid(i))
-                                                mRadialgrid.Add(mLine)
+                                            For i As Integer = 0 To mNumRLines - 1
+                                                mRadialgrid.Add(New cGridLine(mGridLineIDR(i), mOrdinateR(i), mVisibleR(i), mBubbleLocR(i)))
                                             Next
 
-                                            For i As Integer = 0 To cr - 1
-                                                Dim mLine As New cGridLine
-                                                mLine = New cGridLine(crlg(i), crd(i), cre(i), crid(i))
-                                                mCirculargrid.Add(mLine)
+                                            For i As Integer = 0 To mNumTLines - 1
+                                                mCirculargrid.Add(New cGridLine(mGridLineIDT(i), mOrdinateT(i), mVisibleT(i), mBubbleLocT(i)))
                                             Next
 
                                             ' Radial lines are stored as XGrd and circular lines
                                             ' as YGrd. Bs takes the value of the bubble-size
                                             ' argument.
-                                            myModal.GridSystems.Add(New cGridSystem With {.Name = mArrNames(mCtr), .X = gx, .Y = gy, .Rz = gr, .Bs = gbs, .XGrd = mRadialgrid, .YGrd = mCirculargrid, .GridType = eGridSystemType.Cylindrical})
+                                            myModal.GridSystems.Add(New cGridSystem With {.Name = mArrNames(mCtr), .X = mXo, .Y = mYo, .Rz = mRZ, .Bs = mBubbleSize, .XGrd = mRadialgrid, .YGrd = mCirculargrid, .GridType = eGridSystemType.Cylindrical})
                                         End If
 
                                     Case "Cartesian"
-                                        Dim gx As Double = 0.0
-                                        Dim gy As Double = 0.0
-                                        Dim gr As Double = 0.0
+                                        Dim mXo As Double = 0.0
+                                        Dim mYo As Double = 0.0
+                                        Dim mRZ As Double = 0.0
 
-                                        Dim lr As Integer = 0
-                                        Dim xr As Integer = 0
-                                        Dim arlg() As String = New String(0) {}
-                                        Dim axlg() As String = New String(0) {}
-                                        Dim ard() As Double = New Double(0) {}
-                                        Dim axd() As Double = New Double(0) {}
-                                        Dim are() As Boolean = New Boolean(0) {}
-                                        Dim axe() As Boolean = New Boolean(0) {}
-                                        Dim arid() As String = New String(0) {}
-                                        Dim axid() As String = New String(0) {}
+                                        Dim mNumXLines As Integer = 0
+                                        Dim mNumYLines As Integer = 0
+                                        Dim mGridLineIDX() As String = New String(0) {}
+                                        Dim mGridLineIDY() As String = New String(0) {}
+                                        Dim mOrdinateX() As Double = New Double(0) {}
+                                        Dim mOrdinateY() As Double = New Double(0) {}
+                                        Dim mVisibleX() As Boolean = New Boolean(0) {}
+                                        Dim mVisibleY() As Boolean = New Boolean(0) {}
+                                        Dim mBubbleLocX() As String = New String(0) {}
+                                        Dim mBubbleLocY() As String = New String(0) {}
 
-                                        Dim gv As Boolean = False
-                                        Dim gvs As String = String.Empty
-                                        Dim gvh As String = String.Empty
-                                        Dim gvb As Double = 0.0
-                                        Dim gn2 As Integer = 0
-                                        Dim gxc As Integer = 0
-                                        Dim agxcn() As String = New String(0) {}
-                                        Dim agx1() As Double = New Double(0) {}
-                                        Dim agy1() As Double = New Double(0) {}
-                                        Dim agx2() As Double = New Double(0) {}
-                                        Dim agy2() As Double = New Double(0) {}
-                                        Dim gxce() As Boolean = New Boolean(0) {}
-                                        Dim gycn() As String = New String(0) {}
+                                        Dim mStoryRangeIsDefault As Boolean = False
+                                        Dim mTopStory As String = String.Empty
+                                        Dim mBottomStory As String = String.Empty
+                                        Dim mBubbleSize As Double = 0.0
+                                        Dim mGridColor As Integer = 0
+                                        Dim mNumGenLines As Integer = 0
+                                        Dim mGridLineIDGen() As String = New String(0) {}
+                                        Dim mGenOrdX1() As Double = New Double(0) {}
+                                        Dim mGenOrdY1() As Double = New Double(0) {}
+                                        Dim mGenOrdX2() As Double = New Double(0) {}
+                                        Dim mGenOrdY2() As Double = New Double(0) {}
+                                        Dim mVisibleGen() As Boolean = New Boolean(0) {}
+                                        Dim mBubbleLocGen() As String = New String(0) {}
 
-                                        If (SapModel.GridSys.GetGridSysCartesian(mArrNames(mCtr), gx, gy, gr, gv, gvs, gvh, gvb, gn2, lr, arlg, ard, are, arid, xr, axlg, axd, axe, axid, gxc, agxcn, agx1, agy1, agx2, agy2, gxce, gycn) = 0) Then
-                                            Dim mRadialgrid, mCirculargrid As New List(Of cGridLine)
+                                        If (SapModel.GridSys.GetGridSysCartesian(mArrNames(mCtr), mXo, mYo, mRZ, mStoryRangeIsDefault, mTopStory, mBottomStory, mBubbleSize, mGridColor, mNumXLines, mGridLineIDX, mOrdinateX, mVisibleX, mBubbleLocX, mNumYLines, mGridLineIDY, mOrdinateY, mVisibleY, mBubbleLocY, mNumGenLines, mGridLineIDGen, mGenOrdX1, mGenOrdY1, mGenOrdX2, mGenOrdY2, mVisibleGen, mBubbleLocGen) = 0) Then
+                                            Dim mXGridLines, mYGridLines As New List(Of cGridLine)
                                             Dim mGeneralgrid As cGeneralGrid = Nothing
-                                            ' Despite the list names, the Cartesian X lines go
-                                            ' into mRadialgrid (XGrd) and the Y lines into
-                                            ' mCirculargrid (YGrd).
-                                            For i As Integer = 0 To lr - 1
-                                                Dim mLine As New cGridLine
-                                                mLine = New cGridLine(arlg(i), ard(i), are(i), arid(i))
-                                                mRadialgrid.Add(mLine)
+                                            ' The Cartesian X lines go into mXGridLines (XGrd) and
+                                            ' the Y lines into mYGridLines (YGrd).
+                                            For i As Integer = 0 To mNumXLines - 1
+                                                mXGridLines.Add(New cGridLine(mGridLineIDX(i), mOrdinateX(i), mVisibleX(i), mBubbleLocX(i)))
                                             Next
 
-                                            For i As Integer = 0 To xr - 1
-                                                Dim mLine As New cGridLine
-                                                mLine = New cGridLine(axlg(i), axd(i), axe(i), axid(i))
-                                                mCirculargrid.Add(mLine)
+                                            For i As Integer = 0 To mNumYLines - 1
+                                                mYGridLines.Add(New cGridLine(mGridLineIDY(i), mOrdinateY(i), mVisibleY(i), mBubbleLocY(i)))
                                             Next
 
                                             ' A general grid object is built only when the system
                                             ' has general grid lines. Otherwise GeneralGrid stays
                                             ' Nothing.
-                                            If (gxc > 0) Then
-                                                mGeneralgrid = New cGeneralGrid(agxcn.ToList, agx1.ToList, agx2.ToList, agy1.ToList, agy2.ToList, gycn.ToList)
+                                            If (mNumGenLines > 0) Then
+                                                mGeneralgrid = New cGeneralGrid(mGridLineIDGen.ToList, mGenOrdX1.ToList, mGenOrdX2.ToList, mGenOrdY1.ToList, mGenOrdY2.ToList, mBubbleLocGen.ToList)
                                             End If
 
-                                            myModal.GridSystems.Add(New cGridSystem With {.Name = mArrNames(mCtr), .X = gx, .Y = gy, .Rz = gr, .Bs = gvb, .XGrd = mRadialgrid, .YGrd = mCirculargrid, .GeneralGrid = mGeneralgrid, .GridType = eGridSystemType.Cartesian})
+                                            myModal.GridSystems.Add(New cGridSystem With {.Name = mArrNames(mCtr), .X = mXo, .Y = mYo, .Rz = mRZ, .Bs = mBubbleSize, .XGrd = mXGridLines, .YGrd = mYGridLines, .GeneralGrid = mGeneralgrid, .GridType = eGridSystemType.Cartesian})
                                         End If
                                 End Select
                             End If
@@ -568,7 +558,7 @@ Public Class ETABSHandlerV16
                 For mCtr As Integer = 0 To mNoOfFrames - 1
                     xAppViewer.Logger.WriteLog(String.Format("{0} out of {1} frames extracted.", mCtr.ToString, mNoOfFrames.ToString), eLogType.Info, True, False)
 
-                    Dim mSecType As String = String.Empty
+                    Dim mSAuto As String = String.Empty
                     Dim mName As String = mFrameNames(mCtr).Trim
 
                     ' End points are new cPoint objects built from the frame's own coordinates,
@@ -577,15 +567,15 @@ Public Class ETABSHandlerV16
                     Dim jPoint As New cPoint(mPointName2(mCtr), Point2X(mCtr), Point2Y(mCtr), Point2Z(mCtr))
 
                     ' Bounds of 3 give four elements. Only indices 0 to 2 are set, with end-1
-                    ' offsets in mDepthOffsets and end-2 offsets in mWidthOffsets. Index 3 stays
+                    ' offsets in mOffsets1 and end-2 offsets in mOffsets2. Index 3 stays
                     ' 0.
-                    Dim mDepthOffsets(3), mWidthOffsets(3) As Double
-                    mDepthOffsets(0) = Offset1X(mCtr)
-                    mDepthOffsets(1) = Offset1Y(mCtr)
-                    mDepthOffsets(2) = Offset1Z(mCtr)
-                    mWidthOffsets(0) = Offset2X(mCtr)
-                    mWidthOffsets(1) = Offset2Y(mCtr)
-                    mWidthOffsets(2) = Offset2Z(mCtr)
+                    Dim mOffsets1(3), mOffsets2(3) As Double
+                    mOffsets1(0) = Offset1X(mCtr)
+                    mOffsets1(1) = Offset1Y(mCtr)
+                    mOffsets1(2) = Offset1Z(mCtr)
+                    mOffsets2(0) = Offset2X(mCtr)
+                    mOffsets2(1) = Offset2Y(mCtr)
+                    mOffsets2(2) = Offset2Z(mCtr)
 
                     Dim mSecIndex As Integer = 0
 
@@ -612,9 +602,9 @@ Public Class ETABSHandlerV16
                         ' names back to ETABS.
                         myFrame = New cFrameObject(mName, mSecIndex.ToString, iPoint, jPoint, LocalAxesAngle(mCtr))
 
-                        SapModel.FrameObj.GetSection(mName, mSectionName(mCtr), mSecType)
+                        SapModel.FrameObj.GetSection(mName, mSectionName(mCtr), mSAuto)
 
-                        myFrame.SetInsertionPoints(mDepthOffsets, mWidthOffsets, CardinalPoint(mCtr))
+                        myFrame.SetInsertionPoints(mOffsets1, mOffsets2, CardinalPoint(mCtr))
 
                         ' The story comes from GetAllFrames, not from the FrameStories map built
                         ' earlier.
@@ -631,10 +621,10 @@ Public Class ETABSHandlerV16
                 tMsg.AddMessage(xMessages.FailedExtractingFrames, eMessageType.CricalError)
             End If
 
-        Catch ex2 As cCancelProcessException
+        Catch ex As cCancelProcessException
             ' Rethrown untouched so the general handler below does not turn a cancel into an error
             ' message.
-            Throw ex2
+            Throw ex
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
             ' Any other exception becomes a critical error, which stops the remaining geometry
@@ -651,39 +641,38 @@ Public Class ETABSHandlerV16
         Dim mAreaNames() As String = Nothing
         Dim mDeckType As ETABS2016.eDeckType
         Dim mShellType As ETABS2016.eShellType
-        Dim mPropName As String = String.Empty
+        Dim mMatProp As String = String.Empty
         Dim mThickness As Double
-        Dim mIncompFlag As Integer
-        Dim mColor As String = String.Empty
+        Dim mColor As Integer
         Dim mNotes As String = String.Empty
         Dim mGuid As String = String.Empty
         Dim mWallPropType As ETABS2016.eWallPropType
         Dim mSlabType As ETABS2016.eSlabType
-        Dim mMyType As Integer = 0
+        Dim mPropType As Integer = 0
 
         xAppViewer.Logger.WriteLog(xMessages.ExtractingAreaObject, eLogType.Info, True, True)
 
         myModal.PropAreas = New List(Of cPropArea)
 
         ' A failure here skips both properties and shells, with only a warning.
-        If SapModel.PropArea.GetNameList(mNoOfAreaObjects, mAreaNames, mMyType) = 0 Then
+        If SapModel.PropArea.GetNameList(mNoOfAreaObjects, mAreaNames, mPropType) = 0 Then
             For mCtr As Integer = 0 To mNoOfAreaObjects - 1
                 Dim mProp As New cPropArea
                 mProp.N = mAreaNames(mCtr)
 
                 ' Each property name is tried as a deck, wall and slab. Every lookup that returns
                 ' 0 appends mProp, and T ends up as the thickness of the last successful lookup.
-                If SapModel.PropArea.GetDeck(mAreaNames(mCtr), mDeckType, mShellType, mPropName, mThickness, mIncompFlag, mColor, mNotes) = 0 Then
+                If SapModel.PropArea.GetDeck(mAreaNames(mCtr), mDeckType, mShellType, mMatProp, mThickness, mColor, mNotes, mGuid) = 0 Then
                     mProp.T = mThickness
                     myModal.PropAreas.Add(mProp)
                 End If
 
-                If SapModel.PropArea.GetWall(mAreaNames(mCtr), mWallPropType, mShellType, mPropName, mThickness, mIncompFlag, mColor, mNotes) = 0 Then
+                If SapModel.PropArea.GetWall(mAreaNames(mCtr), mWallPropType, mShellType, mMatProp, mThickness, mColor, mNotes, mGuid) = 0 Then
                     mProp.T = mThickness
                     myModal.PropAreas.Add(mProp)
                 End If
 
-                If SapModel.PropArea.GetSlab(mAreaNames(mCtr), mSlabType, mShellType, mPropName, mThickness, mIncompFlag, mColor, mNotes) = 0 Then
+                If SapModel.PropArea.GetSlab(mAreaNames(mCtr), mSlabType, mShellType, mMatProp, mThickness, mColor, mNotes, mGuid) = 0 Then
                     mProp.T = mThickness
                     myModal.PropAreas.Add(mProp)
                 End If
@@ -712,10 +701,10 @@ Public Class ETABSHandlerV16
 
                 Dim mNumberPoints As Integer = 0
                 Dim mPoints() As String = Nothing
-                Dim mAreaName As String
-                mAreaName = String.Empty
+                Dim mAreaPropName As String
+                mAreaPropName = String.Empty
 
-                Dim mOrientation As New ETABS2016.eAreaDesignOrientation
+                Dim mOrientation As ETABS2016.eAreaDesignOrientation = 0
 
                 Dim mSlab As New cSlab
                 mSlab.N = mAreaNames(mCtr)
@@ -725,9 +714,9 @@ Public Class ETABSHandlerV16
                     ' In the element branch, shells whose points cannot be read are skipped. The
                     ' object branch below ignores the return codes.
                     If SapModel.AreaElm.GetPoints(mAreaNames(mCtr), mNumberPoints, mPoints) = 0 Then
-                        SapModel.AreaElm.GetProperty(mAreaNames(mCtr), mAreaName)
+                        SapModel.AreaElm.GetProperty(mAreaNames(mCtr), mAreaPropName)
 
-                        mSlab.PN = mAreaName
+                        mSlab.PN = mAreaPropName
 
                         For j As Integer = 0 To mNumberPoints - 1
                             ' Throws KeyNotFoundException when a corner joint was not extracted.
@@ -744,9 +733,9 @@ Public Class ETABSHandlerV16
                     End If
                 Else
                     SapModel.AreaObj.GetPoints(mAreaNames(mCtr), mNumberPoints, mPoints)
-                    SapModel.AreaObj.GetProperty(mAreaNames(mCtr), mAreaName)
+                    SapModel.AreaObj.GetProperty(mAreaNames(mCtr), mAreaPropName)
 
-                    mSlab.PN = mAreaName
+                    mSlab.PN = mAreaPropName
 
                     For j As Integer = 0 To mNumberPoints - 1
                         Dim myPoint As cPoint = myModelPoints(mPoints(j))
@@ -776,21 +765,21 @@ Public Class ETABSHandlerV16
     Private Sub ExtractLoads(inUploadOption As cUploadOptions)
         myLoads = New cLoads
 
-        Dim mNoOfPatterns As Integer = 0
+        Dim mNoOfItems As Integer = 0
         Dim mType() As Integer = Nothing
-        Dim mLocalOnePt() As Integer = Nothing
+        Dim mDir() As Integer = Nothing
         Dim mCoordinateSys() As String = Nothing
         Dim mRelDistA() As Double = Nothing
         Dim mRelDistB() As Double = Nothing
-        Dim mLoadValue1() As Double = Nothing
-        Dim mLoadValue2() As Double = Nothing
-        Dim mDirect() As Double = Nothing
-        Dim mReplace() As Double = Nothing
+        Dim mDist1() As Double = Nothing
+        Dim mDist2() As Double = Nothing
+        Dim mVal1() As Double = Nothing
+        Dim mVal2() As Double = Nothing
 
         Dim mFrameName() As String = Nothing
         Dim mLoadPatt() As String = Nothing
-        Dim mItem() As String = Nothing
-        Dim mAspatternFlag() As Integer = Nothing
+        Dim mPatternName() As String = Nothing
+        Dim mLCStep() As Integer = Nothing
         Dim mU1() As Double = Nothing
         Dim mU2() As Double = Nothing
         Dim mU3() As Double = Nothing
@@ -805,9 +794,9 @@ Public Class ETABSHandlerV16
             myLoads.FrameDistributedLoads = New List(Of cDistributedLoad)
 
             ' Any return code other than 1 counts as success here.
-            If (SapModel.FrameObj.GetLoadDistributed("ALL", mNoOfPatterns, mFrameName, mLoadPatt, mType, mCoordinateSys, mLocalOnePt, mRelDistA, mRelDistB, mLoadValue1, mLoadValue2, mDirect, mReplace, ETABS2016.eItemType.Group) <> 1) Then
-                For mCtr As Integer = 0 To mNoOfPatterns - 1
-                    Dim myFrameLoad As New cDistributedLoad(mFrameName(mCtr), mLoadPatt(mCtr), mType(mCtr), CDbl(mLocalOnePt(mCtr)), mRelDistA(mCtr), mRelDistB(mCtr), mLoadValue1(mCtr), mLoadValue2(mCtr), mDirect(mCtr), mReplace(mCtr))
+            If (SapModel.FrameObj.GetLoadDistributed("ALL", mNoOfItems, mFrameName, mLoadPatt, mType, mCoordinateSys, mDir, mRelDistA, mRelDistB, mDist1, mDist2, mVal1, mVal2, ETABS2016.eItemType.Group) <> 1) Then
+                For mCtr As Integer = 0 To mNoOfItems - 1
+                    Dim myFrameLoad As New cDistributedLoad(mFrameName(mCtr), mLoadPatt(mCtr), mType(mCtr), mDir(mCtr), mRelDistA(mCtr), mRelDistB(mCtr), mDist1(mCtr), mDist2(mCtr), mVal1(mCtr), mVal2(mCtr))
                     myLoads.FrameDistributedLoads.Add(myFrameLoad)
                 Next
             Else
@@ -816,10 +805,10 @@ Public Class ETABSHandlerV16
         End If
 
         If (inUploadOption.FrameLoadPoint) Then
-            If (SapModel.FrameObj.GetLoadPoint("ALL", mNoOfPatterns, mFrameName, mLoadPatt, mType, mCoordinateSys, mLocalOnePt, mRelDistA, mLoadValue1, mDirect, ETABS2016.eItemType.Group) <> 1) Then
+            If (SapModel.FrameObj.GetLoadPoint("ALL", mNoOfItems, mFrameName, mLoadPatt, mType, mCoordinateSys, mDir, mRelDistA, mDist1, mVal1, ETABS2016.eItemType.Group) <> 1) Then
                 myLoads.FramePointLoads = New List(Of cPointLoad)
-                For mCtr As Integer = 0 To mNoOfPatterns - 1
-                    Dim myFrameLoad As New cPointLoad(mFrameName(mCtr), mLoadPatt(mCtr), mType(mCtr), CDbl(mLocalOnePt(mCtr)), mRelDistA(mCtr), mLoadValue1(mCtr), mDirect(mCtr))
+                For mCtr As Integer = 0 To mNoOfItems - 1
+                    Dim myFrameLoad As New cPointLoad(mFrameName(mCtr), mLoadPatt(mCtr), mType(mCtr), mDir(mCtr), mRelDistA(mCtr), mDist1(mCtr), mVal1(mCtr))
                     myLoads.FramePointLoads.Add(myFrameLoad)
                 Next
             Else
@@ -828,10 +817,10 @@ Public Class ETABSHandlerV16
         End If
 
         If (inUploadOption.FrameLoadTemp) Then
-            If (SapModel.FrameObj.GetLoadTemperature("ALL", mNoOfPatterns, mFrameName, mLoadPatt, mType, mDirect, mItem, ETABS2016.eItemType.Group) <> 1) Then
+            If (SapModel.FrameObj.GetLoadTemperature("ALL", mNoOfItems, mFrameName, mLoadPatt, mType, mVal1, mPatternName, ETABS2016.eItemType.Group) <> 1) Then
                 myLoads.FrameTemperatureLoads = New List(Of cTemperatureLoad)
-                For mCtr As Integer = 0 To mNoOfPatterns - 1
-                    Dim myFrameLoad As New cTemperatureLoad(mFrameName(mCtr), mLoadPatt(mCtr), mType(mCtr), mDirect(mCtr), mItem(mCtr))
+                For mCtr As Integer = 0 To mNoOfItems - 1
+                    Dim myFrameLoad As New cTemperatureLoad(mFrameName(mCtr), mLoadPatt(mCtr), mType(mCtr), mVal1(mCtr), mPatternName(mCtr))
                     myLoads.FrameTemperatureLoads.Add(myFrameLoad)
                 Next
             Else
@@ -842,10 +831,10 @@ Public Class ETABSHandlerV16
         If (inUploadOption.PointLoadDips) Then
             ' mFrameName receives point names for this call. Its name is shared with the frame
             ' load calls above.
-            If (SapModel.PointObj.GetLoadDispl("ALL", mNoOfPatterns, mFrameName, mLoadPatt, mAspatternFlag, mCoordinateSys, mU1, mU2, mU3, mR1, mR2, mR3, ETABS2016.eItemType.Group) <> 1) Then
+            If (SapModel.PointObj.GetLoadDispl("ALL", mNoOfItems, mFrameName, mLoadPatt, mLCStep, mCoordinateSys, mU1, mU2, mU3, mR1, mR2, mR3, ETABS2016.eItemType.Group) <> 1) Then
                 myLoads.PointDispLoads = New List(Of cPointDisplacementLoad)
-                For mCtr As Integer = 0 To mNoOfPatterns - 1
-                    Dim myFrameLoad As New cPointDisplacementLoad(mFrameName(mCtr), mLoadPatt(mCtr), mAspatternFlag(mCtr), mU1(mCtr), mU2(mCtr), mU3(mCtr), mR1(mCtr), mR2(mCtr), mR3(mCtr))
+                For mCtr As Integer = 0 To mNoOfItems - 1
+                    Dim myFrameLoad As New cPointDisplacementLoad(mFrameName(mCtr), mLoadPatt(mCtr), mLCStep(mCtr), mU1(mCtr), mU2(mCtr), mU3(mCtr), mR1(mCtr), mR2(mCtr), mR3(mCtr))
                     myLoads.PointDispLoads.Add(myFrameLoad)
                 Next
             Else
@@ -864,11 +853,11 @@ Public Class ETABSHandlerV16
         Dim U As Double = 0
         Dim A As Double = 0
         Dim G As Double = 0
-        Dim Fc As Double = 0
-        Dim Steel As Double = 0
-        Dim Conc As Double = 0
+        Dim W As Double = 0
+        Dim M As Double = 0
+        Dim Temp As Double = 0
         Dim MatType As ETABS2016.eMatType = ETABS2016.eMatType.Steel
-        Dim MatSubType As Integer = -1
+        Dim SymType As Integer = -1
 
         myModal.Materials = New List(Of cMaterial)
 
@@ -880,11 +869,11 @@ Public Class ETABSHandlerV16
                 For i As Integer = 0 To mTotalMat - 1
                     ' A material is kept only when all three lookups succeed. The output variables
                     ' are reused between materials but are overwritten on every successful pass.
-                    If (SapModel.PropMaterial.GetMPIsotropic(mMatNames(i), E, U, A, G) = 0) AndAlso (SapModel.PropMaterial.GetWeightAndMass(mMatNames(i), Fc, Steel, Conc) = 0) AndAlso
-                                (SapModel.PropMaterial.GetTypeOAPI(mMatNames(i), MatType, MatSubType) = 0) Then
-                        ' The first two GetWeightAndMass outputs are stored as Fc and Steel. Conc
+                    If (SapModel.PropMaterial.GetMPIsotropic(mMatNames(i), E, U, A, G) = 0) AndAlso (SapModel.PropMaterial.GetWeightAndMass(mMatNames(i), W, M, Temp) = 0) AndAlso
+                                (SapModel.PropMaterial.GetTypeOAPI(mMatNames(i), MatType, SymType) = 0) Then
+                        ' The first two GetWeightAndMass outputs are stored as W and M. Temp
                         ' is not stored.
-                        Dim mat As New cMaterial(mMatNames(i), MatType.ToString, E, U, A, G, Fc, Steel)
+                        Dim mat As New cMaterial(mMatNames(i), MatType.ToString, E, U, A, G, W, M)
                         myModal.Materials.Add(mat)
                     End If
                 Next
@@ -952,9 +941,9 @@ Public Class ETABSHandlerV16
         Dim mR2() As Double = {0}
         Dim mR3() As Double = {0}
 
-        Dim mSampledPoints() As String = Nothing
+        Dim mElm() As String = Nothing
         Dim mPoint() As String = Nothing
-        Dim mMaxPoints As Integer = 12
+        Dim mMaxStepNum As Integer = 12
         Dim mItemTypeElement As ETABS2016.eItemTypeElm = ETABS2016.eItemTypeElm.GroupElm
 
         Dim mWriteLine As String = ","
@@ -970,11 +959,11 @@ Public Class ETABSHandlerV16
         Dim mLines As New List(Of cJointDisplacement)
 
         inSapModel.Results.Setup.SetOptionModeShape(0, 0, True)
-        inSapModel.Results.JointDispl("ALL", mItemTypeElement, mCount, mPoint, mSampledPoints, mLoadCase, mStepType, mStepNum, mU1, mU2, mU3, mR1, mR2, mR3)
+        inSapModel.Results.JointDispl("ALL", mItemTypeElement, mCount, mPoint, mElm, mLoadCase, mStepType, mStepNum, mU1, mU2, mU3, mR1, mR2, mR3)
 
         For mPointCount As Integer = 0 To mCount - 1
-            If mStepNum(mPointCount) <= mMaxPoints Then
-                Dim mJointDispl As New cJointDisplacement With {.Obj = mPoint(mPointCount), .Elm = mSampledPoints(mPointCount), .LoadCase = mLoadCase(mPointCount), .LoadType = inLoadPatternType.ToString, .StepType = mStepType(mPointCount), .StepNum = mStepNum(mPointCount),
+            If mStepNum(mPointCount) <= mMaxStepNum Then
+                Dim mJointDispl As New cJointDisplacement With {.Obj = mPoint(mPointCount), .Elm = mElm(mPointCount), .LoadCase = mLoadCase(mPointCount), .LoadType = inLoadPatternType.ToString, .StepType = mStepType(mPointCount), .StepNum = mStepNum(mPointCount),
                                                                 .U1 = cCommon.FormatValue(mU1(mPointCount), 5), .U2 = cCommon.FormatValue(mU2(mPointCount), 5), .U3 = cCommon.FormatValue(mU3(mPointCount), 5), .R1 = cCommon.FormatValue(mR1(mPointCount), 5), .R2 = cCommon.FormatValue(mR2(mPointCount), 5), .R3 = cCommon.FormatValue(mR3(mPointCount), 5)}
                 mLines.Add(mJointDispl)
 
@@ -1021,11 +1010,11 @@ Public Class ETABSHandlerV16
         Dim mR2() As Double = {0}
         Dim mR3() As Double = {0}
 
-        Dim mSampledPoints() As String = Nothing
+        Dim mElm() As String = Nothing
         Dim mPoint() As String = Nothing
         ' Only result steps numbered 12 or lower are written. SaveJointDisplacementForModal uses
         ' the same limit of 12 for mode files.
-        Dim mMaxPoints As Integer = 12
+        Dim mMaxStepNum As Integer = 12
         ' GroupElm with "ALL" asks for element results of every joint in group ALL.
         Dim mItemTypeElement As ETABS2016.eItemTypeElm = ETABS2016.eItemTypeElm.GroupElm
 
@@ -1049,11 +1038,11 @@ Public Class ETABSHandlerV16
         ' No mode range is given and the all-modes flag is set, so mode-shape output is not
         ' limited to one mode.
         inSapModel.Results.Setup.SetOptionModeShape(0, 0, True)
-        inSapModel.Results.JointDispl("ALL", mItemTypeElement, mCount, mPoint, mSampledPoints, mLoadCase, mStepType, mStepNum, mU1, mU2, mU3, mR1, mR2, mR3)
+        inSapModel.Results.JointDispl("ALL", mItemTypeElement, mCount, mPoint, mElm, mLoadCase, mStepType, mStepNum, mU1, mU2, mU3, mR1, mR2, mR3)
 
         For mPointCount As Integer = 0 To mCount - 1
-            If mStepNum(mPointCount) <= mMaxPoints Then
-                Dim mJointDispl As New cJointDisplacement With {.Obj = mPoint(mPointCount), .Elm = mSampledPoints(mPointCount), .LoadCase = mLoadCase(mPointCount), .LoadType = inLoadPatternType.ToString, .StepType = mStepType(mPointCount), .StepNum = mStepNum(mPointCount),
+            If mStepNum(mPointCount) <= mMaxStepNum Then
+                Dim mJointDispl As New cJointDisplacement With {.Obj = mPoint(mPointCount), .Elm = mElm(mPointCount), .LoadCase = mLoadCase(mPointCount), .LoadType = inLoadPatternType.ToString, .StepType = mStepType(mPointCount), .StepNum = mStepNum(mPointCount),
                                                                 .U1 = cCommon.FormatValue(mU1(mPointCount), 5), .U2 = cCommon.FormatValue(mU2(mPointCount), 5), .U3 = cCommon.FormatValue(mU3(mPointCount), 5), .R1 = cCommon.FormatValue(mR1(mPointCount), 5), .R2 = cCommon.FormatValue(mR2(mPointCount), 5), .R3 = cCommon.FormatValue(mR3(mPointCount), 5)}
                 mLines.Add(mJointDispl)
 
@@ -1107,9 +1096,9 @@ Public Class ETABSHandlerV16
         Dim mR2() As Double = {0}
         Dim mR3() As Double = {0}
 
-        Dim mSampledPoints() As String = Nothing
+        Dim mElm() As String = Nothing
         Dim mPoint() As String = Nothing
-        Dim mMaxPoints As Integer = 12
+        Dim mMaxStepNum As Integer = 12
         Dim mItemTypeElement As ETABS2016.eItemTypeElm = ETABS2016.eItemTypeElm.GroupElm
 
 
@@ -1147,17 +1136,17 @@ Public Class ETABSHandlerV16
 
             ' Limits output to the single mode mCtr, so each file holds only that mode's shape.
             inSapModel.Results.Setup.SetOptionModeShape(mCtr, mCtr, False)
-            inSapModel.Results.JointDispl("ALL", mItemTypeElement, mCount, mPoint, mSampledPoints, mLoadCase, mStepType, mStepNum, mU1, mU2, mU3, mR1, mR2, mR3)
+            inSapModel.Results.JointDispl("ALL", mItemTypeElement, mCount, mPoint, mElm, mLoadCase, mStepType, mStepNum, mU1, mU2, mU3, mR1, mR2, mR3)
 
             ' Assumes the periods for this case are listed in mode order, so the entry at mModeNo
             ' - 1 is this mode.
             Dim myModeShape As cModeShape = mModeShapes(mModeNo - 1)
 
             For mPointCount As Integer = 0 To mCount - 1
-                If mStepNum(mPointCount) <= mMaxPoints Then
+                If mStepNum(mPointCount) <= mMaxStepNum Then
                     ' Displacements are scaled by 10^9 and rounded to one decimal. For example, U1
                     ' = 0.0000123456 m is stored as 12345.6.
-                    Dim mJointDispl As New cJointDisplacement With {.Obj = mPoint(mPointCount), .Elm = mSampledPoints(mPointCount), .LoadCase = mLoadCase(mPointCount), .LoadType = inLoadPatternType.ToString, .StepType = mStepType(mPointCount), .StepNum = mStepNum(mPointCount),
+                    Dim mJointDispl As New cJointDisplacement With {.Obj = mPoint(mPointCount), .Elm = mElm(mPointCount), .LoadCase = mLoadCase(mPointCount), .LoadType = inLoadPatternType.ToString, .StepType = mStepType(mPointCount), .StepNum = mStepNum(mPointCount),
                                                                     .U1 = Math.Round(mU1(mPointCount) * (Math.Pow(10, 9)), 1), .U2 = Math.Round(mU2(mPointCount) * (Math.Pow(10, 9)), 1), .U3 = Math.Round(mU3(mPointCount) * (Math.Pow(10, 9)), 1), .R1 = Math.Round(mR1(mPointCount) * (Math.Pow(10, 9)), 1),
                                                                     .R2 = Math.Round(mR2(mPointCount) * (Math.Pow(10, 9)), 1), .R3 = Math.Round(mR3(mPointCount) * (Math.Pow(10, 9)), 1), .Period = myModeShape.Period}
                     mLines.Add(mJointDispl)
@@ -1198,14 +1187,14 @@ Public Class ETABSHandlerV16
     ''' every frame in myModal.Frames. Each file is then compressed.
     ''' </summary>
     Private Sub SaveFrameForces(InParam As cLaunchParam, inLoadCase As String, inSapModel As ETABS2016.cSapModel, inLoadPatternType As ETABS2016.eLoadPatternType)
-        Dim mumCP2 As New List(Of cFrameResult)
-        Dim mumCP3 As New List(Of cFrameResult)
+        Dim mShear2 As New List(Of cFrameResult)
+        Dim mShear3 As New List(Of cFrameResult)
 
-        Dim mumCM3 As New List(Of cFrameResult)
-        Dim mumCM2 As New List(Of cFrameResult)
+        Dim mMoment3 As New List(Of cFrameResult)
+        Dim mMoment2 As New List(Of cFrameResult)
 
-        Dim mumCT As New List(Of cFrameResult)
-        Dim mumCP As New List(Of cFrameResult)
+        Dim mTorsion As New List(Of cFrameResult)
+        Dim mAxial As New List(Of cFrameResult)
 
         Dim mItemType As ETABS2016.eItemTypeElm = ETABS2016.eItemTypeElm.ObjectElm
         Dim NumberResults As Integer = 0
@@ -1224,37 +1213,37 @@ Public Class ETABSHandlerV16
         Dim M3() As Double = Nothing
         Dim mWriteLine As String = ","
 
-        Dim mFileUP As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "AxialForces.txt"
-        Dim mFileCT As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "Torsion.txt"
-        Dim mFileCP2 As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "Shear2.txt"
-        Dim mFileCP3 As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "Shear3.txt"
-        Dim mFileCM2 As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "Moment2.txt"
-        Dim mFileCM3 As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "Moment3.txt"
+        Dim mFileAxial As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "AxialForces.txt"
+        Dim mFileTorsion As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "Torsion.txt"
+        Dim mFileShear2 As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "Shear2.txt"
+        Dim mFileShear3 As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "Shear3.txt"
+        Dim mFileMoment2 As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "Moment2.txt"
+        Dim mFileMoment3 As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "Moment3.txt"
 
-        If File.Exists(mFileUP) Then
-            File.Delete(mFileUP)
+        If File.Exists(mFileAxial) Then
+            File.Delete(mFileAxial)
         End If
-        If File.Exists(mFileCT) Then
-            File.Delete(mFileCT)
+        If File.Exists(mFileTorsion) Then
+            File.Delete(mFileTorsion)
         End If
-        If File.Exists(mFileCP2) Then
-            File.Delete(mFileCP2)
+        If File.Exists(mFileShear2) Then
+            File.Delete(mFileShear2)
         End If
-        If File.Exists(mFileCP3) Then
-            File.Delete(mFileCP3)
+        If File.Exists(mFileShear3) Then
+            File.Delete(mFileShear3)
         End If
-        If File.Exists(mFileCM2) Then
-            File.Delete(mFileCM2)
+        If File.Exists(mFileMoment2) Then
+            File.Delete(mFileMoment2)
         End If
-        If File.Exists(mFileCM3) Then
-            File.Delete(mFileCM3)
+        If File.Exists(mFileMoment3) Then
+            File.Delete(mFileMoment3)
         End If
-        My.Computer.FileSystem.WriteAllText(mFileUP, "[", True)
-        My.Computer.FileSystem.WriteAllText(mFileCT, "[", True)
-        My.Computer.FileSystem.WriteAllText(mFileCP2, "[", True)
-        My.Computer.FileSystem.WriteAllText(mFileCP3, "[", True)
-        My.Computer.FileSystem.WriteAllText(mFileCM2, "[", True)
-        My.Computer.FileSystem.WriteAllText(mFileCM3, "[", True)
+        My.Computer.FileSystem.WriteAllText(mFileAxial, "[", True)
+        My.Computer.FileSystem.WriteAllText(mFileTorsion, "[", True)
+        My.Computer.FileSystem.WriteAllText(mFileShear2, "[", True)
+        My.Computer.FileSystem.WriteAllText(mFileShear3, "[", True)
+        My.Computer.FileSystem.WriteAllText(mFileMoment2, "[", True)
+        My.Computer.FileSystem.WriteAllText(mFileMoment3, "[", True)
 
         ' Only frames kept by ExtractFrames are queried, so frames without a section have no force
         ' files.
@@ -1263,19 +1252,19 @@ Public Class ETABSHandlerV16
             ' that frame. The arrays are overwritten for each frame.
             inSapModel.Results.FrameForce(myModal.Frames(fCount).N, mItemType, NumberResults, Obj, ObjSta, Elm, ElmSta, LoadCase, StepType, StepNum, P, V2, V3, T, M2, M3)
             For fResultCount As Integer = 0 To NumberResults - 1
-                Dim mLoadCaseName As String = Obj(fResultCount)
+                Dim mFrameName As String = Obj(fResultCount)
 
                 Dim mStepNo As Double = StepNum(fResultCount)
                 Dim mStepType As String = StepType(fResultCount)
                 ' Stations are rounded to 3 decimals in m. Torsion values are stored unrounded,
                 ' and the other five components are rounded to 3 decimals.
                 Dim dStation As Double = Math.Round(ObjSta(fResultCount), 3)
-                mumCP.Add(New cFrameResult With {.FrameName = mLoadCaseName, .Value = Math.Round(P(fResultCount), 3), .Station = dStation, .StepNum = mStepNo, .StepType = mStepType})
-                mumCT.Add(New cFrameResult With {.FrameName = mLoadCaseName, .Value = T(fResultCount), .Station = dStation, .StepNum = mStepNo, .StepType = mStepType})
-                mumCM3.Add(New cFrameResult With {.FrameName = mLoadCaseName, .Value = Math.Round(M3(fResultCount), 3), .Station = dStation, .StepNum = mStepNo, .StepType = mStepType})
-                mumCM2.Add(New cFrameResult With {.FrameName = mLoadCaseName, .Value = Math.Round(M2(fResultCount), 3), .Station = dStation, .StepNum = mStepNo, .StepType = mStepType})
-                mumCP2.Add(New cFrameResult With {.FrameName = mLoadCaseName, .Value = Math.Round(V2(fResultCount), 3), .Station = dStation, .StepNum = mStepNo, .StepType = mStepType})
-                mumCP3.Add(New cFrameResult With {.FrameName = mLoadCaseName, .Value = Math.Round(V3(fResultCount), 3), .Station = dStation, .StepNum = mStepNo, .StepType = mStepType})
+                mAxial.Add(New cFrameResult With {.FrameName = mFrameName, .Value = Math.Round(P(fResultCount), 3), .Station = dStation, .StepNum = mStepNo, .StepType = mStepType})
+                mTorsion.Add(New cFrameResult With {.FrameName = mFrameName, .Value = T(fResultCount), .Station = dStation, .StepNum = mStepNo, .StepType = mStepType})
+                mMoment3.Add(New cFrameResult With {.FrameName = mFrameName, .Value = Math.Round(M3(fResultCount), 3), .Station = dStation, .StepNum = mStepNo, .StepType = mStepType})
+                mMoment2.Add(New cFrameResult With {.FrameName = mFrameName, .Value = Math.Round(M2(fResultCount), 3), .Station = dStation, .StepNum = mStepNo, .StepType = mStepType})
+                mShear2.Add(New cFrameResult With {.FrameName = mFrameName, .Value = Math.Round(V2(fResultCount), 3), .Station = dStation, .StepNum = mStepNo, .StepType = mStepType})
+                mShear3.Add(New cFrameResult With {.FrameName = mFrameName, .Value = Math.Round(V3(fResultCount), 3), .Station = dStation, .StepNum = mStepNo, .StepType = mStepType})
                 ' Only the last result of the last frame clears the separator, which closes the
                 ' final batch without a comma.
                 If ((fCount + 1 = myModal.Frames.Count) AndAlso (fResultCount + 1 = NumberResults)) Then
@@ -1284,34 +1273,34 @@ Public Class ETABSHandlerV16
 
                 ' All six lists grow in step, so the axial list's count decides when every list is
                 ' flushed. A flush happens at 501 items or at the last record.
-                If mumCP.Count > 500 Or mWriteLine = "" Then
+                If mAxial.Count > 500 Or mWriteLine = "" Then
 
                     ' Each delegate touches only its own list and file. mWriteLine is only read
                     ' while they run.
                     Parallel.Invoke(Sub()
-                                        Dim mLine As String = cCommon.ConvertToJson(mumCP).Replace("[", "").Replace("]", "") & mWriteLine
-                                        My.Computer.FileSystem.WriteAllText(mFileUP, mLine, True)
-                                        mumCP.Clear()
+                                        Dim mLine As String = cCommon.ConvertToJson(mAxial).Replace("[", "").Replace("]", "") & mWriteLine
+                                        My.Computer.FileSystem.WriteAllText(mFileAxial, mLine, True)
+                                        mAxial.Clear()
                                     End Sub, Sub()
-                                                 Dim mLine As String = cCommon.ConvertToJson(mumCT).Replace("[", "").Replace("]", "") & mWriteLine
-                                                 My.Computer.FileSystem.WriteAllText(mFileCT, mLine, True)
-                                                 mumCT.Clear()
+                                                 Dim mLine As String = cCommon.ConvertToJson(mTorsion).Replace("[", "").Replace("]", "") & mWriteLine
+                                                 My.Computer.FileSystem.WriteAllText(mFileTorsion, mLine, True)
+                                                 mTorsion.Clear()
                                              End Sub, Sub()
-                                                          Dim mLine As String = cCommon.ConvertToJson(mumCP2).Replace("[", "").Replace("]", "") & mWriteLine
-                                                          My.Computer.FileSystem.WriteAllText(mFileCP2, mLine, True)
-                                                          mumCP2.Clear()
+                                                          Dim mLine As String = cCommon.ConvertToJson(mShear2).Replace("[", "").Replace("]", "") & mWriteLine
+                                                          My.Computer.FileSystem.WriteAllText(mFileShear2, mLine, True)
+                                                          mShear2.Clear()
                                                       End Sub, Sub()
-                                                                   Dim mLine As String = cCommon.ConvertToJson(mumCP3).Replace("[", "").Replace("]", "") & mWriteLine
-                                                                   My.Computer.FileSystem.WriteAllText(mFileCP3, mLine, True)
-                                                                   mumCP3.Clear()
+                                                                   Dim mLine As String = cCommon.ConvertToJson(mShear3).Replace("[", "").Replace("]", "") & mWriteLine
+                                                                   My.Computer.FileSystem.WriteAllText(mFileShear3, mLine, True)
+                                                                   mShear3.Clear()
                                                                End Sub, Sub()
-                                                                            Dim mLine As String = cCommon.ConvertToJson(mumCM2).Replace("[", "").Replace("]", "") & mWriteLine
-                                                                            My.Computer.FileSystem.WriteAllText(mFileCM2, mLine, True)
-                                                                            mumCM2.Clear()
+                                                                            Dim mLine As String = cCommon.ConvertToJson(mMoment2).Replace("[", "").Replace("]", "") & mWriteLine
+                                                                            My.Computer.FileSystem.WriteAllText(mFileMoment2, mLine, True)
+                                                                            mMoment2.Clear()
                                                                         End Sub, Sub()
-                                                                                     Dim mLine As String = cCommon.ConvertToJson(mumCM3).Replace("[", "").Replace("]", "") & mWriteLine
-                                                                                     My.Computer.FileSystem.WriteAllText(mFileCM3, mLine, True)
-                                                                                     mumCM3.Clear()
+                                                                                     Dim mLine As String = cCommon.ConvertToJson(mMoment3).Replace("[", "").Replace("]", "") & mWriteLine
+                                                                                     My.Computer.FileSystem.WriteAllText(mFileMoment3, mLine, True)
+                                                                                     mMoment3.Clear()
                                                                                  End Sub)
                 End If
                 Application.DoEvents()
@@ -1330,28 +1319,28 @@ Public Class ETABSHandlerV16
         ' delegate.
         Parallel.Invoke(
             Sub()
-                cResultsIO.CloseJsonArray(mFileUP, mumCP)
-                cResultsIO.CompressFile(mFileUP, True, "")
+                cResultsIO.CloseJsonArray(mFileAxial, mAxial)
+                cResultsIO.CompressFile(mFileAxial, True, "")
             End Sub,
             Sub()
-                cResultsIO.CloseJsonArray(mFileCT, mumCT)
-                cResultsIO.CompressFile(mFileCT, True, "")
+                cResultsIO.CloseJsonArray(mFileTorsion, mTorsion)
+                cResultsIO.CompressFile(mFileTorsion, True, "")
             End Sub,
             Sub()
-                cResultsIO.CloseJsonArray(mFileCP2, mumCP2)
-                cResultsIO.CompressFile(mFileCP2, True, "")
+                cResultsIO.CloseJsonArray(mFileShear2, mShear2)
+                cResultsIO.CompressFile(mFileShear2, True, "")
             End Sub,
             Sub()
-                cResultsIO.CloseJsonArray(mFileCP3, mumCP3)
-                cResultsIO.CompressFile(mFileCP3, True, "")
+                cResultsIO.CloseJsonArray(mFileShear3, mShear3)
+                cResultsIO.CompressFile(mFileShear3, True, "")
             End Sub,
             Sub()
-                cResultsIO.CloseJsonArray(mFileCM2, mumCM2)
-                cResultsIO.CompressFile(mFileCM2, True, "")
+                cResultsIO.CloseJsonArray(mFileMoment2, mMoment2)
+                cResultsIO.CompressFile(mFileMoment2, True, "")
             End Sub,
             Sub()
-                cResultsIO.CloseJsonArray(mFileCM3, mumCM3)
-                cResultsIO.CompressFile(mFileCM3, True, "")
+                cResultsIO.CloseJsonArray(mFileMoment3, mMoment3)
+                cResultsIO.CompressFile(mFileMoment3, True, "")
             End Sub)
     End Sub
 
@@ -1360,7 +1349,6 @@ Public Class ETABSHandlerV16
     ''' present units are kN_m_C at this point.
     ''' </summary>
     Private Function GetFrameSection(inSectionName As String, inFrameName As String) As cPropFrameXS
-        Dim FileNameCombo As String = Nothing
         Dim FileName As String = Nothing
         Dim mMatProp As String = Nothing
         Dim h, B, TF, TW As Double
@@ -1383,7 +1371,7 @@ Public Class ETABSHandlerV16
             Case ETABS2016.eFramePropType.Channel
                 Resultpropid = New cPropFrameXS
 
-                SapModel.PropFrame.GetChannel(inSectionName, FileNameCombo, mMatProp, h, B, TF, TW, InColor, InNotes, GUID)
+                SapModel.PropFrame.GetChannel(inSectionName, FileName, mMatProp, h, B, TF, TW, InColor, InNotes, GUID)
                 Resultpropid.H = h
                 Resultpropid.BF = B
                 Resultpropid.TF = TF
@@ -1394,7 +1382,7 @@ Public Class ETABSHandlerV16
             Case ETABS2016.eFramePropType.I
                 Resultpropid = New cPropFrameXS
 
-                SapModel.PropFrame.GetISection(inSectionName, FileNameCombo, mMatProp, h, B, TF, TW, mT2b, mTfb, InColor, InNotes, GUID)
+                SapModel.PropFrame.GetISection(inSectionName, FileName, mMatProp, h, B, TF, TW, mT2b, mTfb, InColor, InNotes, GUID)
                 Resultpropid.H = h
                 Resultpropid.BF = B
                 Resultpropid.TF = TF
@@ -1407,7 +1395,7 @@ Public Class ETABSHandlerV16
             Case ETABS2016.eFramePropType.T
                 ' This is the only section getter whose return code is checked. A failure keeps
                 ' the empty record created above.
-                If SapModel.PropFrame.GetTee(inSectionName, FileNameCombo, mMatProp, h, B, TF, TW, InColor, InNotes, GUID) <> 1 Then
+                If SapModel.PropFrame.GetTee(inSectionName, FileName, mMatProp, h, B, TF, TW, InColor, InNotes, GUID) <> 1 Then
                     Resultpropid.H = h
                     Resultpropid.BF = B
                     Resultpropid.TF = TF
@@ -1419,14 +1407,14 @@ Public Class ETABSHandlerV16
             Case ETABS2016.eFramePropType.Rectangular
                 Resultpropid = New cPropFrameXS
 
-                SapModel.PropFrame.GetRectangle(inSectionName, FileNameCombo, mMatProp, h, B, InColor, InNotes, GUID)
+                SapModel.PropFrame.GetRectangle(inSectionName, FileName, mMatProp, h, B, InColor, InNotes, GUID)
                 Resultpropid.H = h
                 Resultpropid.BF = B
                 Resultpropid.ST = eSectionTypes.Rectangular
                 Resultpropid.Mat = mMatProp
 
             Case ETABS2016.eFramePropType.Pipe
-                SapModel.PropFrame.GetPipe(inSectionName, FileNameCombo, mMatProp, h, TW, InColor, InNotes, GUID)
+                SapModel.PropFrame.GetPipe(inSectionName, FileName, mMatProp, h, TW, InColor, InNotes, GUID)
                 Resultpropid = New cPropFrameXS
 
                 Resultpropid.H = h
@@ -1438,7 +1426,7 @@ Public Class ETABSHandlerV16
 
                 Resultpropid = New cPropFrameXS
 
-                SapModel.PropFrame.GetCircle(inSectionName, FileNameCombo, mMatProp, h, InColor, InNotes, GUID)
+                SapModel.PropFrame.GetCircle(inSectionName, FileName, mMatProp, h, InColor, InNotes, GUID)
                 Resultpropid.H = h
                 Resultpropid.ST = eSectionTypes.Circle
                 Resultpropid.Mat = mMatProp
@@ -1446,7 +1434,7 @@ Public Class ETABSHandlerV16
             Case ETABS2016.eFramePropType.Angle
                 Resultpropid = New cPropFrameXS
 
-                SapModel.PropFrame.GetAngle(inSectionName, FileNameCombo, mMatProp, h, B, TF, TW, InColor, InNotes, GUID)
+                SapModel.PropFrame.GetAngle(inSectionName, FileName, mMatProp, h, B, TF, TW, InColor, InNotes, GUID)
                 Resultpropid.H = h
                 Resultpropid.BF = B
                 Resultpropid.TF = TF
@@ -1457,7 +1445,7 @@ Public Class ETABSHandlerV16
             Case ETABS2016.eFramePropType.Box
                 Resultpropid = New cPropFrameXS
 
-                SapModel.PropFrame.GetTube(inSectionName, FileNameCombo, mMatProp, h, B, TF, TW, InColor, InNotes, GUID)
+                SapModel.PropFrame.GetTube(inSectionName, FileName, mMatProp, h, B, TF, TW, InColor, InNotes, GUID)
                 Resultpropid.H = h
                 Resultpropid.BF = B
                 Resultpropid.TF = TF
@@ -1466,33 +1454,33 @@ Public Class ETABSHandlerV16
                 Resultpropid.Mat = mMatProp
 
             Case ETABS2016.eFramePropType.ConcreteTee
-                Dim mFlag As Boolean = False
+                Dim mIsTTBeam As Boolean = False
 
                 Resultpropid = New cPropFrameXS
 
-                Dim tfFlange, tfStem As Double
-                SapModel.PropFrame.GetConcreteTee(inSectionName, FileNameCombo, mMatProp, h, B, TF, tfFlange, tfStem, mFlag, InColor, InNotes, GUID)
+                Dim mTwF, mTwT As Double
+                SapModel.PropFrame.GetConcreteTee(inSectionName, FileName, mMatProp, h, B, TF, mTwF, mTwT, mIsTTBeam, InColor, InNotes, GUID)
                 Resultpropid.H = h
                 Resultpropid.BF = B
                 Resultpropid.TF = TF
-                Resultpropid.TwF = tfFlange
-                Resultpropid.TwT = tfStem
+                Resultpropid.TwF = mTwF
+                Resultpropid.TwT = mTwT
                 Resultpropid.ST = eSectionTypes.ConcreteTee
                 Resultpropid.Mat = mMatProp
 
             Case ETABS2016.eFramePropType.Concrete_L
-                Dim mFlag As Boolean = False
-                Dim mAda As Boolean = False
-                Dim t2b, tfl As Double
+                Dim mMirrorAbout3 As Boolean = False
+                Dim mMirrorAbout2 As Boolean = False
+                Dim mTwC, mTwT As Double
 
                 Resultpropid = New cPropFrameXS
 
-                SapModel.PropFrame.GetConcreteL(inSectionName, FileNameCombo, mMatProp, h, B, TF, t2b, tfl, mAda, mFlag, InColor, InNotes, GUID)
+                SapModel.PropFrame.GetConcreteL(inSectionName, FileName, mMatProp, h, B, TF, mTwC, mTwT, mMirrorAbout2, mMirrorAbout3, InColor, InNotes, GUID)
                 Resultpropid.H = h
                 Resultpropid.BF = B
                 Resultpropid.TF = TF
-                Resultpropid.TwC = t2b
-                Resultpropid.TwT = tfl
+                Resultpropid.TwC = mTwC
+                Resultpropid.TwT = mTwT
                 Resultpropid.ST = eSectionTypes.Concrete_L
                 Resultpropid.Mat = mMatProp
 
@@ -1526,7 +1514,7 @@ Public Class ETABSHandlerV16
             System.Windows.Forms.Application.DoEvents()
 
             If (Not (SapModel Is Nothing)) Then
-                xAppViewer.Logger.WriteLog(String.Format(xMessages.StartResultExtraction), eLogType.Info, True)
+                xAppViewer.Logger.WriteLog(xMessages.StartResultExtraction, eLogType.Info, True)
 
                 ' Output selection is reset, and again before each case, so each call returns
                 ' results for one case or combo only.
@@ -1539,14 +1527,14 @@ Public Class ETABSHandlerV16
                     Dim myLoad As cLoadCase = New cLoadCase()
                     Dim type As ETABS2016.eLoadCaseType = 0
                     Dim sLoadType As ETABS2016.eLoadPatternType = 0
-                    Dim sAutoType As Integer = 0
-                    Dim sSuper As Integer = 0
+                    Dim sSubType As Integer = 0
+                    Dim sDesignTypeOption As Integer = 0
                     Dim sAuto As Integer = 0
 
                     ' First pass: only LinearStatic and Modal cases are listed.
                     ' SaveJointDisplacementForModal needs its cLoadCase object to be in this list
                     ' already.
-                    If (SapModel.LoadCases.GetTypeOAPI_1(mLoadCase, type, sAutoType, sLoadType, sSuper, sAuto) = 0 AndAlso (type = ETABS2016.eLoadCaseType.LinearStatic Or type = ETABS2016.eLoadCaseType.Modal)) Then
+                    If (SapModel.LoadCases.GetTypeOAPI_1(mLoadCase, type, sSubType, sLoadType, sDesignTypeOption, sAuto) = 0 AndAlso (type = ETABS2016.eLoadCaseType.LinearStatic Or type = ETABS2016.eLoadCaseType.Modal)) Then
                         myLoad.Name = mLoadCase
                         myLoad.LoadCaseType = type.ToString
                         allLoadCases.Add(myLoad)
@@ -1560,14 +1548,14 @@ Public Class ETABSHandlerV16
                     ' can still list them.
                     If Not mLoadCase.StartsWith("~") Then
                         Dim ltype As ETABS2016.eLoadCaseType = 0
-                        Dim sAutoType As Integer = 0
+                        Dim sSubType As Integer = 0
                         Dim sLoadType As ETABS2016.eLoadPatternType = 0
-                        Dim sSuper As Integer = 0
+                        Dim sDesignTypeOption As Integer = 0
                         Dim sAuto As Integer = 0
                         SapModel.Results.Setup.DeselectAllCasesAndCombosForOutput()
 
 
-                        SapModel.LoadCases.GetTypeOAPI_1(mLoadCase, ltype, sAutoType, sLoadType, sSuper, sAuto)
+                        SapModel.LoadCases.GetTypeOAPI_1(mLoadCase, ltype, sSubType, sLoadType, sDesignTypeOption, sAuto)
 
                         ' Every selected name must exist in AvailableLoadCases. A missing one
                         ' makes LCaseDet Nothing, and the whole results step fails.
@@ -1637,7 +1625,6 @@ Public Class ETABSHandlerV16
             End If
 
             xAppViewer.Logger.WriteLog(xMessages.ResultExtractionCompleted, eLogType.Info, True)
-            Exit Sub
         Catch ex As Exception
             ' Logged as fatal and rethrown. StartDataExtraction turns this into a warning.
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
@@ -1682,24 +1669,24 @@ Public Class ETABSHandlerV16
         Dim sCaseType As ETABS2016.eLoadCaseType
         Dim sSubType As Integer
         Dim sLoadCase() As String = Nothing
-        Dim canRun() As Integer = Nothing
+        Dim caseStatus() As Integer = Nothing
         Dim sLoadType As ETABS2016.eLoadPatternType = 0
-        Dim sAutoType As Integer = 0
-        Dim sSuper As Integer = 0
+        Dim sDesignTypeOption As Integer = 0
+        Dim sAuto As Integer = 0
 
         xAppViewer.UploadOptions.AvailableLoadCases = New List(Of cLoadCaseDetail)
 
-        If (SapModel.Analyze.GetCaseStatus(numCases, sLoadCase, canRun) <> 1) Then
+        If (SapModel.Analyze.GetCaseStatus(numCases, sLoadCase, caseStatus) <> 1) Then
             For lCtr As Integer = 0 To numCases - 1
                 ' Only cases whose status value is 4 are offered.
-                If canRun(lCtr) = 4 Then
+                If caseStatus(lCtr) = 4 Then
                     Dim myLoad As cLoadCaseDetail = New cLoadCaseDetail()
                     myLoad.Name = sLoadCase(lCtr)
                     myLoad.RunStatus = True
 
                     ' Offered cases exclude names starting with "~" and any type other than
                     ' LinearStatic or Modal.
-                    If (Not myLoad.Name.StartsWith("~") AndAlso SapModel.LoadCases.GetTypeOAPI_1(myLoad.Name, sCaseType, sSubType, sLoadType, sAutoType, sSuper) = 0 AndAlso (sCaseType = ETABS2016.eLoadCaseType.LinearStatic Or sCaseType = ETABS2016.eLoadCaseType.Modal)) Then
+                    If (Not myLoad.Name.StartsWith("~") AndAlso SapModel.LoadCases.GetTypeOAPI_1(myLoad.Name, sCaseType, sSubType, sLoadType, sDesignTypeOption, sAuto) = 0 AndAlso (sCaseType = ETABS2016.eLoadCaseType.LinearStatic Or sCaseType = ETABS2016.eLoadCaseType.Modal)) Then
                         xAppViewer.UploadOptions.AvailableLoadCases.Add(myLoad)
                     End If
 
@@ -1709,9 +1696,9 @@ Public Class ETABSHandlerV16
         End If
 
         If xAppViewer.ApplicationMode <> eAppMode.REMOTE Then
-            Dim myLoadCases As New fUploadOptions
+            Dim mOptionsForm As New fUploadOptions
             Try
-                If myLoadCases.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If mOptionsForm.ShowDialog = Windows.Forms.DialogResult.OK Then
                     GetUploadSetting = True
                 Else
                     ' Returning False makes StartDataExtraction report a user termination.
@@ -1727,9 +1714,9 @@ Public Class ETABSHandlerV16
             ' extension.
             xAppViewer.UploadOptions.ModelName = Path.GetFileNameWithoutExtension(xAppViewer.ModelNameAndPath)
 
-            For lCount1 As Integer = 0 To xAppViewer.UploadOptions.AvailableLoadCases.Count - 1
+            For lCtr As Integer = 0 To xAppViewer.UploadOptions.AvailableLoadCases.Count - 1
                 ' Every available case is appended to whatever SelectedLoadCases already holds.
-                xAppViewer.UploadOptions.SelectedLoadCases.Add(xAppViewer.UploadOptions.AvailableLoadCases(lCount1).Name)
+                xAppViewer.UploadOptions.SelectedLoadCases.Add(xAppViewer.UploadOptions.AvailableLoadCases(lCtr).Name)
             Next
 
             GetUploadSetting = True
