@@ -175,8 +175,7 @@ Public Class SAPHandler : Implements IOAPIHandler
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
             ' The caller gets a connection-failure message in place of the remoting detail,
             ' which has already been logged.
-            ex = New RemotingException(xMessages.FailedToConnectSAP2000)
-            Throw ex
+            Throw New RemotingException(xMessages.FailedToConnectSAP2000)
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
             tMsg.AddMessage(xMessages.ErrorWhileProcessing, eMessageType.CricalError)
@@ -191,8 +190,8 @@ Public Class SAPHandler : Implements IOAPIHandler
             ' SAP2000 is closed on a separate thread, so returning is not held up by
             ' ApplicationExit. That thread also clears SapModel and SAPObject, so this handler
             ' must not be used for a second extraction.
-            Dim closeTheadETABS As New Thread(AddressOf ThreadToCloseETABS)
-            closeTheadETABS.Start()
+            Dim closeThread As New Thread(AddressOf ThreadToCloseSAP)
+            closeThread.Start()
         End Try
 
         Return tMsg
@@ -241,7 +240,7 @@ Public Class SAPHandler : Implements IOAPIHandler
                                         Dim RadialBubbleLoc(0) As String
                                         Dim CartesianBubbleLoc(0) As String
                                         Dim CirclularCount As Integer = 0
-                                        Dim NCirclularCount As Integer = 0
+                                        Dim CartesianCount As Integer = 0
                                         Dim CirclularName(0) As String
                                         Dim CartesianName(0) As String
                                         Dim CirclularCoord(0) As Double
@@ -254,7 +253,7 @@ Public Class SAPHandler : Implements IOAPIHandler
                                         Dim RadialdispID(0) As Integer
                                         Dim CirclulardispID(0) As Integer
                                         Dim CartesiandispID(0) As Integer
-                                        If SapModel.CoordSys.GetCoordSysCylindrical(myGridSysNames(Ind), x, y, z, rz, ry, rx, RadialCount, CirclularCount, NCirclularCount, RadialName, CirclularName,
+                                        If SapModel.CoordSys.GetCoordSysCylindrical(myGridSysNames(Ind), x, y, z, rz, ry, rx, RadialCount, CirclularCount, CartesianCount, RadialName, CirclularName,
                                          CartesianName, RadialCoord, CirclularCoord, CartesianCoord, RadialId, CirclularId, CartesianId, RadialActive, CirclularActive, CartesianActive, RadialBubbleLoc,
                                          CirclularBubbleLoc, CartesianBubbleLoc, RadialdispID, CirclulardispID, CartesiandispID) = 0 Then
                                             Dim RadialLines As New List(Of cGridLine)
@@ -266,7 +265,7 @@ Public Class SAPHandler : Implements IOAPIHandler
                                             For GridCount As Integer = 0 To CirclularCount - 1
                                                 CirclualarLines.Add(New cGridLine(CirclularName(GridCount), CirclularCoord(GridCount), CirclularActive(GridCount), CirclularBubbleLoc(GridCount)))
                                             Next
-                                            For GridCount As Integer = 0 To NCirclularCount - 1
+                                            For GridCount As Integer = 0 To CartesianCount - 1
                                                 CartesianLines.Add(New cGridLine(CartesianName(GridCount), CartesianCoord(GridCount), CartesianActive(GridCount), CartesianBubbleLoc(GridCount)))
                                             Next
                                             ' Radial lines go to XGrd, circular lines to YGrd
@@ -463,18 +462,18 @@ Public Class SAPHandler : Implements IOAPIHandler
         Dim myFrameCount As Integer = 0
         Dim myFrames() As String = Nothing
         Dim SectionName As String = Nothing
-        Dim InsertionPointCardinalDir As Integer = 0
-        Dim Group As String = "Global"
+        Dim CardinalPoint As Integer = 0
+        Dim OffsetCSys As String = "Global"
         Dim Point1 As String = String.Empty
         Dim Point2 As String = String.Empty
-        Dim InVal0 As Double = 0, InVal1 As Double = 0, InVal2 As Double = 0
-        Dim InVal3 As Double = 0, InVal4 As Double = 0, InVal5 As Double = 0
-        Dim Cantilever, Transform As Boolean
+        Dim X1 As Double = 0, Y1 As Double = 0, Z1 As Double = 0
+        Dim X2 As Double = 0, Y2 As Double = 0, Z2 As Double = 0
+        Dim Mirror2, StiffTransform As Boolean
         ' Four-element arrays that GetInsertionPoint fills; they are passed straight to
         ' SetInsertionPoints.
         Dim Offset1() As Double = New Double(3) {}
         Dim Offset2() As Double = New Double(3) {}
-        Dim Label As String = Nothing
+        Dim AutoSelect As String = Nothing
         Dim Orient As Double = 0
         Dim Advanced As Boolean = False
         Try
@@ -488,14 +487,14 @@ Public Class SAPHandler : Implements IOAPIHandler
                 ' The trimmed name is used both for the OAPI calls and for the stored frame.
                 Dim FrameName As String = myFrames(Ind).Trim
                 SapModel.FrameObj.GetPoints(FrameName, Point1, Point2)
-                SapModel.PointObj.GetCoordCartesian(Point1, InVal0, InVal1, InVal2)
-                SapModel.PointObj.GetCoordCartesian(Point2, InVal3, InVal4, InVal5)
-                Dim StartPt As New cPoint(Point1, InVal0, InVal1, InVal2)
-                Dim EndPt As New cPoint(Point2, InVal3, InVal4, InVal5)
+                SapModel.PointObj.GetCoordCartesian(Point1, X1, Y1, Z1)
+                SapModel.PointObj.GetCoordCartesian(Point2, X2, Y2, Z2)
+                Dim StartPt As New cPoint(Point1, X1, Y1, Z1)
+                Dim EndPt As New cPoint(Point2, X2, Y2, Z2)
 
-                SapModel.FrameObj.GetInsertionPoint(FrameName, InsertionPointCardinalDir, Cantilever, Transform, Offset1, Offset2, Group)
+                SapModel.FrameObj.GetInsertionPoint(FrameName, CardinalPoint, Mirror2, StiffTransform, Offset1, Offset2, OffsetCSys)
 
-                SapModel.FrameObj.GetSection(FrameName, SectionName, Label)
+                SapModel.FrameObj.GetSection(FrameName, SectionName, AutoSelect)
                 SapModel.FrameObj.GetLocalAxes(FrameName, Orient, Advanced)
 
                 Dim SectionId As Integer = 0
@@ -517,7 +516,7 @@ Public Class SAPHandler : Implements IOAPIHandler
                         SectionId = myModal.FrameSections.IndexOf(mySection)
                     End If
                     Dim myFrame As New cFrameObject(FrameName, SectionId.ToString, StartPt, EndPt, Orient)
-                    myFrame.SetInsertionPoints(Offset1, Offset2, InsertionPointCardinalDir)
+                    myFrame.SetInsertionPoints(Offset1, Offset2, CardinalPoint)
 
                     myModal.Frames.Add(myFrame)
                     '============= Cancel Progress
@@ -542,15 +541,15 @@ Public Class SAPHandler : Implements IOAPIHandler
         ' joints taken from myModelPoints. Failures here are warnings, not critical errors.
         Dim myNumberNames As Integer = 0
         Dim myAreaNames() As String = Nothing
-        Dim myPropertyName As String = String.Empty
-        Dim myAreaNumber As Double
-        Dim myModifierNumber As Integer
-        Dim PropFile As String = String.Empty
-        Dim FileName As String = String.Empty
-        Dim Units As Integer = 0
+        Dim MatProp As String = String.Empty
+        Dim Thickness As Double
+        Dim Color As Integer
+        Dim Notes As String = String.Empty
+        Dim GUID As String = String.Empty
+        Dim PropType As Integer = 0
 
         myModal.PropAreas = New List(Of cPropArea)
-        If SapModel.PropArea.GetNameList(myNumberNames, myAreaNames, Units) = 0 Then
+        If SapModel.PropArea.GetNameList(myNumberNames, myAreaNames, PropType) = 0 Then
             xAppViewer.Logger.WriteLog(xMessages.ExtractingAreaObject, eLogType.Info, True, True)
             xAppViewer.Logger.WriteLog($"{xMessages.TotalAreasObjects}={myNumberNames}", eLogType.Info, True, False)
 
@@ -560,11 +559,11 @@ Public Class SAPHandler : Implements IOAPIHandler
                 Dim myObj As New cPropArea
                 Dim myAreaTyp As Integer = -1
                 Dim ShellType As Integer
-                Dim IsThermal As Boolean
+                Dim DrillingDOF As Boolean
                 Dim MatAngle As Double
                 Dim BendThick As Double
-                Dim IsModified As Boolean
-                Dim CountDefaultAreas As Integer
+                Dim Incompatible As Boolean
+                Dim LayerCount As Integer
                 Dim LayerNameArray() As String = Nothing
                 Dim DistArray() As Double = Nothing
                 Dim ThicknessArray() As Double = Nothing
@@ -581,28 +580,28 @@ Public Class SAPHandler : Implements IOAPIHandler
                 ' Area property types other than these three are not added to PropAreas.
                 Select Case myAreaTyp
                     Case 1 ' Shell
-                        SapModel.PropArea.GetShell_1(myAreaNames(i), ShellType, IsThermal, myPropertyName, MatAngle, myAreaNumber, BendThick, myModifierNumber, PropFile, FileName)
+                        SapModel.PropArea.GetShell_1(myAreaNames(i), ShellType, DrillingDOF, MatProp, MatAngle, Thickness, BendThick, Color, Notes, GUID)
                         ' For layered shells the stored thickness is the thickest single
                         ' layer. For example, layers of 0.02, 0.20 and 0.02 give 0.20, not the
                         ' 0.24 total.
-                        If SapModel.PropArea.GetShellLayer_1(myAreaNames(i), CountDefaultAreas, LayerNameArray, DistArray, ThicknessArray, LayerTypeArray, NumberIntPtsArray, MaterialNameArray, MatAngleArray, S11TypeArray, S22TypeArray, S12TypeArray) = 0 Then
-                            myAreaNumber = ThicknessArray.Max
+                        If SapModel.PropArea.GetShellLayer_1(myAreaNames(i), LayerCount, LayerNameArray, DistArray, ThicknessArray, LayerTypeArray, NumberIntPtsArray, MaterialNameArray, MatAngleArray, S11TypeArray, S22TypeArray, S12TypeArray) = 0 Then
+                            Thickness = ThicknessArray.Max
                         End If
 
                         myObj.Typ = "1"
-                        myObj.T = myAreaNumber
+                        myObj.T = Thickness
                         myObj.B = BendThick
                         myModal.PropAreas.Add(myObj)
                     Case 2 ' Plane
                         Dim PlaneType As Integer
-                        SapModel.PropArea.GetPlane(myAreaNames(i), PlaneType, myPropertyName, MatAngle, myAreaNumber, IsModified, myModifierNumber, PropFile, FileName)
+                        SapModel.PropArea.GetPlane(myAreaNames(i), PlaneType, MatProp, MatAngle, Thickness, Incompatible, Color, Notes, GUID)
                         myObj.Typ = "2"
-                        myObj.T = myAreaNumber
+                        myObj.T = Thickness
                         myModal.PropAreas.Add(myObj)
                     Case 3 ' Asolid
                         Dim AsolidArc As Double
-                        Dim MaterialName As String = String.Empty
-                        SapModel.PropArea.GetAsolid(myAreaNames(i), myPropertyName, MatAngle, AsolidArc, IsModified, MaterialName, myModifierNumber, PropFile, FileName)
+                        Dim CSys As String = String.Empty
+                        SapModel.PropArea.GetAsolid(myAreaNames(i), MatProp, MatAngle, AsolidArc, Incompatible, CSys, Color, Notes, GUID)
                         myObj.Typ = "3"
                         ' Asolid entries store the arc angle in A and no thickness.
                         myObj.A = AsolidArc
@@ -713,10 +712,10 @@ Public Class SAPHandler : Implements IOAPIHandler
         '===================== Variables for Holding Loads + Results Sets + Combinations
         Dim NumberItems As Integer = 0
         Dim myFrames() As String = Nothing
-        Dim LoadCaseName() As String = Nothing
+        Dim LoadPat() As String = Nothing
         Dim MyType() As Integer = Nothing
-        Dim CoordSysType() As String = Nothing
-        Dim DistType() As Integer = Nothing
+        Dim CSys() As String = Nothing
+        Dim Dir() As Integer = Nothing
         Dim RD1() As Double = Nothing
         Dim RD2() As Double = Nothing
         Dim FD1() As Double = Nothing
@@ -736,11 +735,11 @@ Public Class SAPHandler : Implements IOAPIHandler
         '==================== Frame Load Distributed
         If inUploadOption.FrameLoadDistributed Then
             myLoads.FrameDistributedLoads = New List(Of cDistributedLoad)
-            If SapModel.FrameObj.GetLoadDistributed("ALL", NumberItems, myFrames, LoadCaseName, MyType, CoordSysType, DistType, RD1, RD2, FD1, FD2, Val1, Val2, eItemType.Group) <> 1 Then
+            If SapModel.FrameObj.GetLoadDistributed("ALL", NumberItems, myFrames, LoadPat, MyType, CSys, Dir, RD1, RD2, FD1, FD2, Val1, Val2, eItemType.Group) <> 1 Then
 
                 For Ind As Integer = 0 To NumberItems - 1
-                    Dim frameLoad As New cDistributedLoad(myFrames(Ind), LoadCaseName(Ind), MyType(Ind),
-                                                          DistType(Ind), RD1(Ind), RD2(Ind), FD1(Ind), FD2(Ind), Val1(Ind), Val2(Ind))
+                    Dim frameLoad As New cDistributedLoad(myFrames(Ind), LoadPat(Ind), MyType(Ind),
+                                                          Dir(Ind), RD1(Ind), RD2(Ind), FD1(Ind), FD2(Ind), Val1(Ind), Val2(Ind))
                     myLoads.FrameDistributedLoads.Add(frameLoad)
                 Next
             Else
@@ -750,11 +749,11 @@ Public Class SAPHandler : Implements IOAPIHandler
 
         '==========================point load object
         If inUploadOption.FrameLoadPoint Then
-            If SapModel.FrameObj.GetLoadPoint("ALL", NumberItems, myFrames, LoadCaseName, MyType, CoordSysType, DistType, RD1, FD1, Val1, eItemType.Group) <> 1 Then
+            If SapModel.FrameObj.GetLoadPoint("ALL", NumberItems, myFrames, LoadPat, MyType, CSys, Dir, RD1, FD1, Val1, eItemType.Group) <> 1 Then
                 myLoads.FramePointLoads = New List(Of cPointLoad)
                 For Ind As Integer = 0 To NumberItems - 1
-                    Dim pointLoad As New cPointLoad(myFrames(Ind), LoadCaseName(Ind), MyType(Ind),
-                                                          DistType(Ind), RD1(Ind), FD1(Ind), Val1(Ind))
+                    Dim pointLoad As New cPointLoad(myFrames(Ind), LoadPat(Ind), MyType(Ind),
+                                                          Dir(Ind), RD1(Ind), FD1(Ind), Val1(Ind))
 
                     myLoads.FramePointLoads.Add(pointLoad)
                 Next
@@ -765,10 +764,10 @@ Public Class SAPHandler : Implements IOAPIHandler
 
         If inUploadOption.FrameLoadTemp Then
             '============================Frame Temperature
-            If SapModel.FrameObj.GetLoadTemperature("ALL", NumberItems, myFrames, LoadCaseName, MyType, Val1, LoadPatName, eItemType.Group) <> 1 Then
+            If SapModel.FrameObj.GetLoadTemperature("ALL", NumberItems, myFrames, LoadPat, MyType, Val1, LoadPatName, eItemType.Group) <> 1 Then
                 myLoads.FrameTemperatureLoads = New List(Of cTemperatureLoad)
                 For Ind As Integer = 0 To NumberItems - 1
-                    Dim frameLoad As New cTemperatureLoad(myFrames(Ind), LoadCaseName(Ind), MyType(Ind),
+                    Dim frameLoad As New cTemperatureLoad(myFrames(Ind), LoadPat(Ind), MyType(Ind),
                                                           Val1(Ind), LoadPatName(Ind))
 
                     myLoads.FrameTemperatureLoads.Add(frameLoad)
@@ -781,11 +780,11 @@ Public Class SAPHandler : Implements IOAPIHandler
         '========================Joint Loads
 
         If inUploadOption.PointLoadDips Then
-            If SapModel.PointObj.GetLoadDispl("ALL", NumberItems, myFrames, LoadCaseName, JtStep, CoordSysType, U1, U2, U3, R1, R2, R3, eItemType.Group) <> 1 Then
+            If SapModel.PointObj.GetLoadDispl("ALL", NumberItems, myFrames, LoadPat, JtStep, CSys, U1, U2, U3, R1, R2, R3, eItemType.Group) <> 1 Then
                 myLoads.PointDispLoads = New List(Of cPointDisplacementLoad)
 
                 For Ind As Integer = 0 To NumberItems - 1
-                    Dim jointDispLoad As New cPointDisplacementLoad(myFrames(Ind), LoadCaseName(Ind), JtStep(Ind), U1(Ind), U2(Ind), U3(Ind), R1(Ind), R2(Ind), R3(Ind))
+                    Dim jointDispLoad As New cPointDisplacementLoad(myFrames(Ind), LoadPat(Ind), JtStep(Ind), U1(Ind), U2(Ind), U3(Ind), R1(Ind), R2(Ind), R3(Ind))
                     myLoads.PointDispLoads.Add(jointDispLoad)
                 Next
 
@@ -816,7 +815,7 @@ Public Class SAPHandler : Implements IOAPIHandler
         Dim W As Double = 0
         Dim M As Double = 0
         Dim PropType As eMatType = eMatType.Steel
-        Dim myT As Integer = 0
+        Dim SymType As Integer = 0
 
         Dim myMats As cMaterial
 
@@ -828,7 +827,7 @@ Public Class SAPHandler : Implements IOAPIHandler
                     ' AndAlso stops at the first call that fails.
                     If SapModel.PropMaterial.GetMPIsotropic(name(i), E, U, A, G) = 0 _
                         AndAlso SapModel.PropMaterial.GetWeightAndMass(name(i), W, M) = 0 _
-                        AndAlso SapModel.PropMaterial.GetTypeOAPI(name(i), PropType, myT) = 0 Then
+                        AndAlso SapModel.PropMaterial.GetTypeOAPI(name(i), PropType, SymType) = 0 Then
 
                         ' PropType.ToString gives the enum member name, such as "Steel".
                         myMats = New cMaterial(name(i), PropType.ToString, E, U, A, G, W, M)
@@ -862,23 +861,23 @@ Public Class SAPHandler : Implements IOAPIHandler
     ''' </summary>
     Private Sub SaveFrameForces(ByVal InParam As cLaunchParam, inLoadCase As String, inSapModel As cSapModel, inLoadPatternType As eLoadPatternType)
         Dim AxialForce As List(Of cFrameResult) = New List(Of cFrameResult)
-        Dim StressP_M As List(Of cFrameResult) = New List(Of cFrameResult)
-
-        Dim StressV2 As List(Of cFrameResult) = New List(Of cFrameResult)
-        Dim StressV3 As List(Of cFrameResult) = New List(Of cFrameResult)
-
         Dim Torsion As List(Of cFrameResult) = New List(Of cFrameResult)
 
-        Dim StressM2 As List(Of cFrameResult) = New List(Of cFrameResult)
+        Dim Shear2 As List(Of cFrameResult) = New List(Of cFrameResult)
+        Dim Shear3 As List(Of cFrameResult) = New List(Of cFrameResult)
 
-        Dim myElement As eItemTypeElm = eItemTypeElm.ObjectElm
+        Dim Moment2 As List(Of cFrameResult) = New List(Of cFrameResult)
+
+        Dim Moment3 As List(Of cFrameResult) = New List(Of cFrameResult)
+
+        Dim myItemTypeElm As eItemTypeElm = eItemTypeElm.ObjectElm
         Dim myCount As Integer = 0
-        Dim myOBJNameA() As String = Nothing
+        Dim myObj() As String = Nothing
         Dim myStation() As Double = Nothing
-        Dim myFrameNames() As String = Nothing
+        Dim myElm() As String = Nothing
         Dim myElmStation() As Double = Nothing
         Dim myLoadCases() As String = Nothing
-        Dim myStep() As String = Nothing
+        Dim myStepType() As String = Nothing
         Dim myStepNumber() As Double = Nothing
         Dim myP() As Double = Nothing
         Dim myV2() As Double = Nothing
@@ -887,64 +886,64 @@ Public Class SAPHandler : Implements IOAPIHandler
         Dim myM2() As Double = Nothing
         Dim myM3() As Double = Nothing
         Dim myStart As String = ","
-        Dim myFile As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "AxialForces.txt"
-        Dim myFile2 As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "Torsion.txt"
-        Dim myFile3 As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "Shear2.txt"
-        Dim myFile4 As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "Shear3.txt"
-        Dim myFile5 As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "Moment2.txt"
-        Dim myFile6 As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "Moment3.txt"
+        Dim axialFile As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "AxialForces.txt"
+        Dim torsionFile As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "Torsion.txt"
+        Dim shear2File As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "Shear2.txt"
+        Dim shear3File As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "Shear3.txt"
+        Dim moment2File As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "Moment2.txt"
+        Dim moment3File As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "Moment3.txt"
 
 
 
         ' The files are only ever appended to, so leftovers from an earlier run of the same
         ' load case must be removed first.
-        If System.IO.File.Exists(myFile) Then
-            System.IO.File.Delete(myFile)
+        If System.IO.File.Exists(axialFile) Then
+            System.IO.File.Delete(axialFile)
         End If
-        If System.IO.File.Exists(myFile2) Then
-            System.IO.File.Delete(myFile2)
+        If System.IO.File.Exists(torsionFile) Then
+            System.IO.File.Delete(torsionFile)
         End If
-        If System.IO.File.Exists(myFile3) Then
-            System.IO.File.Delete(myFile3)
+        If System.IO.File.Exists(shear2File) Then
+            System.IO.File.Delete(shear2File)
         End If
-        If System.IO.File.Exists(myFile4) Then
-            System.IO.File.Delete(myFile4)
+        If System.IO.File.Exists(shear3File) Then
+            System.IO.File.Delete(shear3File)
         End If
-        If System.IO.File.Exists(myFile5) Then
-            System.IO.File.Delete(myFile5)
+        If System.IO.File.Exists(moment2File) Then
+            System.IO.File.Delete(moment2File)
         End If
-        If System.IO.File.Exists(myFile6) Then
-            System.IO.File.Delete(myFile6)
+        If System.IO.File.Exists(moment3File) Then
+            System.IO.File.Delete(moment3File)
         End If
 
         ' Opens each file as a JSON array. The matching "]" is appended after the frame loop,
         ' just before compression.
-        My.Computer.FileSystem.WriteAllText(myFile, "[", True)
-        My.Computer.FileSystem.WriteAllText(myFile2, "[", True)
-        My.Computer.FileSystem.WriteAllText(myFile3, "[", True)
-        My.Computer.FileSystem.WriteAllText(myFile4, "[", True)
-        My.Computer.FileSystem.WriteAllText(myFile5, "[", True)
-        My.Computer.FileSystem.WriteAllText(myFile6, "[", True)
+        My.Computer.FileSystem.WriteAllText(axialFile, "[", True)
+        My.Computer.FileSystem.WriteAllText(torsionFile, "[", True)
+        My.Computer.FileSystem.WriteAllText(shear2File, "[", True)
+        My.Computer.FileSystem.WriteAllText(shear3File, "[", True)
+        My.Computer.FileSystem.WriteAllText(moment2File, "[", True)
+        My.Computer.FileSystem.WriteAllText(moment3File, "[", True)
 
         For count As Integer = 0 To myModal.Frames.Count - 1
             ' With ObjectElm this returns every station and step of one frame. myCount and the
             ' arrays are refilled on each call.
-            inSapModel.Results.FrameForce(myModal.Frames(count).N, myElement, myCount, myOBJNameA, myStation, myFrameNames, myElmStation, myLoadCases, myStep, myStepNumber, myP, myV2, myV3, myT, myM2, myM3)
+            inSapModel.Results.FrameForce(myModal.Frames(count).N, myItemTypeElm, myCount, myObj, myStation, myElm, myElmStation, myLoadCases, myStepType, myStepNumber, myP, myV2, myV3, myT, myM2, myM3)
             For cnt As Integer = 0 To myCount - 1
-                Dim myName As String = myOBJNameA(cnt)
+                Dim myName As String = myObj(cnt)
                 Dim myStepNumberItem As Double = myStepNumber(cnt)
-                Dim sType As String = myStep(cnt)
+                Dim sType As String = myStepType(cnt)
                 ' Stations and most force values are rounded to 3 decimals, so 2.34567 becomes
-                ' 2.346. StressP_M keeps myT unrounded.
+                ' 2.346. Torsion keeps myT unrounded.
                 Dim mysta = Math.Round(myStation(cnt), 3)
                 AxialForce.Add(New cFrameResult With {.FrameName = myName, .Value = Math.Round(myP(cnt), 3), .Station = mysta, .StepNum = myStepNumberItem, .StepType = sType})
-                StressP_M.Add(New cFrameResult With {.FrameName = myName, .Value = myT(cnt), .Station = mysta, .StepNum = myStepNumberItem, .StepType = sType})
+                Torsion.Add(New cFrameResult With {.FrameName = myName, .Value = myT(cnt), .Station = mysta, .StepNum = myStepNumberItem, .StepType = sType})
 
-                StressV2.Add(New cFrameResult With {.FrameName = myName, .Value = Math.Round(myV2(cnt), 3), .Station = mysta, .StepNum = myStepNumberItem, .StepType = sType})
-                StressV3.Add(New cFrameResult With {.FrameName = myName, .Value = Math.Round(myV3(cnt), 3), .Station = mysta, .StepNum = myStepNumberItem, .StepType = sType})
+                Shear2.Add(New cFrameResult With {.FrameName = myName, .Value = Math.Round(myV2(cnt), 3), .Station = mysta, .StepNum = myStepNumberItem, .StepType = sType})
+                Shear3.Add(New cFrameResult With {.FrameName = myName, .Value = Math.Round(myV3(cnt), 3), .Station = mysta, .StepNum = myStepNumberItem, .StepType = sType})
 
-                Torsion.Add(New cFrameResult With {.FrameName = myName, .Value = Math.Round(myM2(cnt), 3), .Station = mysta, .StepNum = myStepNumberItem, .StepType = sType})
-                StressM2.Add(New cFrameResult With {.FrameName = myName, .Value = Math.Round(myM3(cnt), 3), .Station = mysta, .StepNum = myStepNumberItem, .StepType = sType})
+                Moment2.Add(New cFrameResult With {.FrameName = myName, .Value = Math.Round(myM2(cnt), 3), .Station = mysta, .StepNum = myStepNumberItem, .StepType = sType})
+                Moment3.Add(New cFrameResult With {.FrameName = myName, .Value = Math.Round(myM3(cnt), 3), .Station = mysta, .StepNum = myStepNumberItem, .StepType = sType})
 
                 ' myStart becomes empty only on the last result row of the last frame. That
                 ' final batch is therefore written without a trailing comma, ready for the
@@ -966,33 +965,33 @@ Public Class SAPHandler : Implements IOAPIHandler
                     Parallel.Invoke(
                     Sub()
                         Dim jsonString As String = cCommon.ConvertToJson(AxialForce).Replace("[", "").Replace("]", "") & myStart
-                        My.Computer.FileSystem.WriteAllText(myFile, jsonString, True)
+                        My.Computer.FileSystem.WriteAllText(axialFile, jsonString, True)
                         AxialForce.Clear()
                     End Sub,
                     Sub()
-                        Dim jsonString As String = cCommon.ConvertToJson(StressP_M).Replace("[", "").Replace("]", "") & myStart
-                        My.Computer.FileSystem.WriteAllText(myFile2, jsonString, True)
-                        StressP_M.Clear()
+                        Dim jsonString As String = cCommon.ConvertToJson(Torsion).Replace("[", "").Replace("]", "") & myStart
+                        My.Computer.FileSystem.WriteAllText(torsionFile, jsonString, True)
+                        Torsion.Clear()
                     End Sub,
                     Sub()
-                        Dim jsonString As String = cCommon.ConvertToJson(StressV2).Replace("[", "").Replace("]", "") & myStart
-                        My.Computer.FileSystem.WriteAllText(myFile3, jsonString, True)
-                        StressV2.Clear()
+                        Dim jsonString As String = cCommon.ConvertToJson(Shear2).Replace("[", "").Replace("]", "") & myStart
+                        My.Computer.FileSystem.WriteAllText(shear2File, jsonString, True)
+                        Shear2.Clear()
                     End Sub,
                      Sub()
-                         Dim jsonString As String = cCommon.ConvertToJson(StressV3).Replace("[", "").Replace("]", "") & myStart
-                         My.Computer.FileSystem.WriteAllText(myFile4, jsonString, True)
-                         StressV3.Clear()
+                         Dim jsonString As String = cCommon.ConvertToJson(Shear3).Replace("[", "").Replace("]", "") & myStart
+                         My.Computer.FileSystem.WriteAllText(shear3File, jsonString, True)
+                         Shear3.Clear()
                      End Sub,
                       Sub()
-                          Dim jsonString As String = cCommon.ConvertToJson(Torsion).Replace("[", "").Replace("]", "") & myStart
-                          My.Computer.FileSystem.WriteAllText(myFile5, jsonString, True)
-                          Torsion.Clear()
+                          Dim jsonString As String = cCommon.ConvertToJson(Moment2).Replace("[", "").Replace("]", "") & myStart
+                          My.Computer.FileSystem.WriteAllText(moment2File, jsonString, True)
+                          Moment2.Clear()
                       End Sub,
                       Sub()
-                          Dim jsonString As String = cCommon.ConvertToJson(StressM2).Replace("[", "").Replace("]", "") & myStart
-                          My.Computer.FileSystem.WriteAllText(myFile6, jsonString, True)
-                          StressM2.Clear()
+                          Dim jsonString As String = cCommon.ConvertToJson(Moment3).Replace("[", "").Replace("]", "") & myStart
+                          My.Computer.FileSystem.WriteAllText(moment3File, jsonString, True)
+                          Moment3.Clear()
                       End Sub
                         )
 
@@ -1017,28 +1016,28 @@ Public Class SAPHandler : Implements IOAPIHandler
         ' file holds just "[]".
         Parallel.Invoke(
                         Sub()
-                            cResultsIO.CloseJsonArray(myFile, AxialForce)
-                            cResultsIO.CompressFile(myFile, True, "")
+                            cResultsIO.CloseJsonArray(axialFile, AxialForce)
+                            cResultsIO.CompressFile(axialFile, True, "")
                         End Sub,
                     Sub()
-                        cResultsIO.CloseJsonArray(myFile2, StressP_M)
-                        cResultsIO.CompressFile(myFile2, True, "")
+                        cResultsIO.CloseJsonArray(torsionFile, Torsion)
+                        cResultsIO.CompressFile(torsionFile, True, "")
                     End Sub,
                     Sub()
-                        cResultsIO.CloseJsonArray(myFile3, StressV2)
-                        cResultsIO.CompressFile(myFile3, True, "")
+                        cResultsIO.CloseJsonArray(shear2File, Shear2)
+                        cResultsIO.CompressFile(shear2File, True, "")
                     End Sub,
                      Sub()
-                         cResultsIO.CloseJsonArray(myFile4, StressV3)
-                         cResultsIO.CompressFile(myFile4, True, "")
+                         cResultsIO.CloseJsonArray(shear3File, Shear3)
+                         cResultsIO.CompressFile(shear3File, True, "")
                      End Sub,
                       Sub()
-                          cResultsIO.CloseJsonArray(myFile5, Torsion)
-                          cResultsIO.CompressFile(myFile5, True, "")
+                          cResultsIO.CloseJsonArray(moment2File, Moment2)
+                          cResultsIO.CompressFile(moment2File, True, "")
                       End Sub,
                       Sub()
-                          cResultsIO.CloseJsonArray(myFile6, StressM2)
-                          cResultsIO.CompressFile(myFile6, True, "")
+                          cResultsIO.CloseJsonArray(moment3File, Moment3)
+                          cResultsIO.CompressFile(moment3File, True, "")
                       End Sub
                         )
 
@@ -1076,7 +1075,7 @@ Public Class SAPHandler : Implements IOAPIHandler
         Dim SecType As eFramePropType
         Dim frameSection As New cPropFrameXS
 
-        SapModel.PropFrame.GetSectProps(inSectionName, Area, As2, As3, Torsion, I22, I33, R22, R33, Z22, Z33, S22, S33)
+        SapModel.PropFrame.GetSectProps(inSectionName, Area, As2, As3, Torsion, I22, I33, S22, S33, Z22, Z33, R22, R33)
 
         SapModel.PropFrame.GetModifiers(inSectionName, Modifiers)
 
@@ -1196,13 +1195,13 @@ Public Class SAPHandler : Implements IOAPIHandler
                 For cnt As Integer = 0 To xAppViewer.UploadOptions.SelectedLoadCases.Count - 1
                     Dim myLoadCaseName As String = xAppViewer.UploadOptions.SelectedLoadCases(cnt)
                     Dim myLoadCaseType As eLoadCaseType
-                    Dim mySubLoadCasesCount As Integer
+                    Dim mySubType As Integer
                     Dim myLoadPatternType As eLoadPatternType = Nothing
-                    Dim myApprovedDesignType As Integer = Nothing
-                    Dim myInactiveCase As Integer = Nothing
+                    Dim myDesignTypeOption As Integer = Nothing
+                    Dim myAuto As Integer = Nothing
                     Dim myLoadCase As New cLoadCase
 
-                    If SapModel.LoadCases.GetTypeOAPI_1(myLoadCaseName, myLoadCaseType, mySubLoadCasesCount, myLoadPatternType, myApprovedDesignType, myInactiveCase) = 0 AndAlso (myLoadCaseType = eLoadCaseType.LinearStatic Or myLoadCaseType = eLoadCaseType.Modal) Then
+                    If SapModel.LoadCases.GetTypeOAPI_1(myLoadCaseName, myLoadCaseType, mySubType, myLoadPatternType, myDesignTypeOption, myAuto) = 0 AndAlso (myLoadCaseType = eLoadCaseType.LinearStatic Or myLoadCaseType = eLoadCaseType.Modal) Then
                         myLoadCase.Name = myLoadCaseName
                         myLoadCase.LoadCaseType = myLoadCaseType.ToString
 
@@ -1216,10 +1215,10 @@ Public Class SAPHandler : Implements IOAPIHandler
                 For cnt As Integer = 0 To xAppViewer.UploadOptions.SelectedLoadCases.Count - 1
                     Dim myLoadCaseName As String = xAppViewer.UploadOptions.SelectedLoadCases(cnt)
                     Dim myLoadCaseType As eLoadCaseType
-                    Dim mySubLoadCasesCount As Integer = Nothing
+                    Dim mySubType As Integer = Nothing
                     Dim myDesignType As eLoadPatternType = Nothing
-                    Dim myApprovedDesignType As Integer = Nothing
-                    Dim myInactiveCase As Integer = Nothing
+                    Dim myDesignTypeOption As Integer = Nothing
+                    Dim myAuto As Integer = Nothing
                     Dim myLoadPatternType As eLoadPatternType
 
                     ' Names beginning with "~" are skipped. GetUploadSetting never offers them
@@ -1230,7 +1229,7 @@ Public Class SAPHandler : Implements IOAPIHandler
                     '======================= for each selected case get an analysis result
                     SapModel.Results.Setup.DeselectAllCasesAndCombosForOutput()
 
-                    SapModel.LoadCases.GetTypeOAPI_1(myLoadCaseName, myLoadCaseType, mySubLoadCasesCount, myDesignType, myApprovedDesignType, myInactiveCase)
+                    SapModel.LoadCases.GetTypeOAPI_1(myLoadCaseName, myLoadCaseType, mySubType, myDesignType, myDesignTypeOption, myAuto)
                     SapModel.LoadPatterns.GetLoadType(myLoadCaseName, myLoadPatternType)
 
                     ' Only this case is selected, so every results call below returns rows for
@@ -1305,13 +1304,13 @@ Public Class SAPHandler : Implements IOAPIHandler
         Dim StepNum(0) As Double
         Dim Obj() As String = Nothing
         Dim Elm() As String = Nothing
-        Dim U11() As Double = Nothing
-        Dim U22() As Double = Nothing
-        Dim U33() As Double = Nothing
-        Dim R11() As Double = Nothing
-        Dim R22() As Double = Nothing
-        Dim R33() As Double = Nothing
-        Dim MaxStation As Integer = 12
+        Dim U1() As Double = Nothing
+        Dim U2() As Double = Nothing
+        Dim U3() As Double = Nothing
+        Dim R1() As Double = Nothing
+        Dim R2() As Double = Nothing
+        Dim R3() As Double = Nothing
+        Dim MaxStep As Integer = 12
         Dim ElementType As eItemTypeElm = eItemTypeElm.GroupElm
         Dim myStartCharacter As String = ","
         Dim myFile As String = cResultsIO.GetModelResultlsDirForLoadCase(InParam.UserId, InParam.ModelId, inLoadCase) & "JointDisplacement.txt"
@@ -1332,17 +1331,17 @@ Public Class SAPHandler : Implements IOAPIHandler
 
         ' "ALL" with GroupElm asks for the joints of the group named ALL, for the case
         ' currently selected for output.
-        SapModel.Results.JointDispl("ALL", ElementType, NumberResults, Obj, Elm, LoadCase, StepType, StepNum, U11, U22, U33, R11, R22, R33)
+        SapModel.Results.JointDispl("ALL", ElementType, NumberResults, Obj, Elm, LoadCase, StepType, StepNum, U1, U2, U3, R1, R2, R3)
 
         For ResultCount As Integer = 0 To NumberResults - 1
 
-            If StepNum(ResultCount) <= MaxStation Then
+            If StepNum(ResultCount) <= MaxStep Then
 
 
                 Dim myRes As New cJointDisplacement With
-                    {.Obj = Obj(ResultCount), .Elm = Elm(ResultCount), .LoadCase = LoadCase(ResultCount), .LoadType = inLoadPatternType.ToString, .StepType = StepType(ResultCount), .StepNum = StepNum(ResultCount), .U1 = cCommon.FormatValue(U11(ResultCount), 5),
-                    .U2 = cCommon.FormatValue(U22(ResultCount), 5), .U3 = cCommon.FormatValue(U33(ResultCount), 5), .R1 = cCommon.FormatValue(R11(ResultCount), 5),
-                    .R2 = cCommon.FormatValue(R22(ResultCount), 5), .R3 = cCommon.FormatValue(R33(ResultCount), 5)
+                    {.Obj = Obj(ResultCount), .Elm = Elm(ResultCount), .LoadCase = LoadCase(ResultCount), .LoadType = inLoadPatternType.ToString, .StepType = StepType(ResultCount), .StepNum = StepNum(ResultCount), .U1 = cCommon.FormatValue(U1(ResultCount), 5),
+                    .U2 = cCommon.FormatValue(U2(ResultCount), 5), .U3 = cCommon.FormatValue(U3(ResultCount), 5), .R1 = cCommon.FormatValue(R1(ResultCount), 5),
+                    .R2 = cCommon.FormatValue(R2(ResultCount), 5), .R3 = cCommon.FormatValue(R3(ResultCount), 5)
                     }
 
                 jointDispLoads.Add(myRes)
@@ -1372,8 +1371,8 @@ Public Class SAPHandler : Implements IOAPIHandler
 
         '======================= Update Again
         If jointDispLoads.Count > 0 Then
-            Dim jsonString4 As String = cCommon.ConvertToJson(jointDispLoads).Replace("[", "").Replace("]", "")
-            My.Computer.FileSystem.WriteAllText(myFile, jsonString4, True)
+            Dim jsonString As String = cCommon.ConvertToJson(jointDispLoads).Replace("[", "").Replace("]", "")
+            My.Computer.FileSystem.WriteAllText(myFile, jsonString, True)
             jointDispLoads.Clear()
         End If
         My.Computer.FileSystem.WriteAllText(myFile, "]", True)
@@ -1393,13 +1392,13 @@ Public Class SAPHandler : Implements IOAPIHandler
         Dim StepNum(0) As Double
         Dim Obj() As String = Nothing
         Dim Elm() As String = Nothing
-        Dim U11() As Double = Nothing
-        Dim U22() As Double = Nothing
-        Dim U33() As Double = Nothing
-        Dim R11() As Double = Nothing
-        Dim R22() As Double = Nothing
-        Dim R33() As Double = Nothing
-        Dim MaxStation As Integer = 12
+        Dim U1() As Double = Nothing
+        Dim U2() As Double = Nothing
+        Dim U3() As Double = Nothing
+        Dim R1() As Double = Nothing
+        Dim R2() As Double = Nothing
+        Dim R3() As Double = Nothing
+        Dim MaxStep As Integer = 12
 
         Dim ElementType As eItemTypeElm = eItemTypeElm.GroupElm
 
@@ -1419,8 +1418,6 @@ Public Class SAPHandler : Implements IOAPIHandler
             MaxNumbers = Modes.Count
         End If
         For cnt As Integer = 1 To MaxNumbers
-
-            Dim cntFixxed As Integer = cnt
 
             Dim myStartCharacter As String = ","
 
@@ -1449,21 +1446,21 @@ Public Class SAPHandler : Implements IOAPIHandler
             ' Limits the next JointDispl call to the single mode cnt, so each file holds
             ' exactly one shape.
             SapModel.Results.Setup.SetOptionModeShape(cnt, cnt, False)
-            SapModel.Results.JointDispl("ALL", ElementType, NumberResults, Obj, Elm, LoadCase, StepType, StepNum, U11, U22, U33, R11, R22, R33)
+            SapModel.Results.JointDispl("ALL", ElementType, NumberResults, Obj, Elm, LoadCase, StepType, StepNum, U1, U2, U3, R1, R2, R3)
 
-            Dim myMode As cModeShape = Modes(cntFixxed - 1)
+            Dim myMode As cModeShape = Modes(cnt - 1)
 
             For ResultCount As Integer = 0 To NumberResults - 1
 
-                If StepNum(ResultCount) <= MaxStation Then
+                If StepNum(ResultCount) <= MaxStep Then
 
 
                     ' Mode shape components are scaled by 10^9 and rounded to one decimal, so
                     ' 1.2345E-09 becomes 1.2. Each row carries the period of its own mode.
                     Dim myRes As New cJointDisplacement With
                     {.Obj = Obj(ResultCount), .Elm = Elm(ResultCount), .LoadCase = LoadCase(ResultCount), .LoadType = inLoadPatternType.ToString, .StepType = StepType(ResultCount), .StepNum = StepNum(ResultCount),
-                    .U1 = Math.Round(U11(ResultCount) * Math.Pow(10, 9), 1), .U2 = Math.Round(U22(ResultCount) * Math.Pow(10, 9), 1), .U3 = Math.Round(U33(ResultCount) * Math.Pow(10, 9), 1), .R1 = Math.Round(R11(ResultCount) * Math.Pow(10, 9), 1),
-                    .R2 = Math.Round(R22(ResultCount) * Math.Pow(10, 9), 1), .R3 = Math.Round(R33(ResultCount) * Math.Pow(10, 9), 1), .Period = myMode.Period
+                    .U1 = Math.Round(U1(ResultCount) * Math.Pow(10, 9), 1), .U2 = Math.Round(U2(ResultCount) * Math.Pow(10, 9), 1), .U3 = Math.Round(U3(ResultCount) * Math.Pow(10, 9), 1), .R1 = Math.Round(R1(ResultCount) * Math.Pow(10, 9), 1),
+                    .R2 = Math.Round(R2(ResultCount) * Math.Pow(10, 9), 1), .R3 = Math.Round(R3(ResultCount) * Math.Pow(10, 9), 1), .Period = myMode.Period
                     }
 
                     jointDispLoads.Add(myRes)
@@ -1492,8 +1489,8 @@ Public Class SAPHandler : Implements IOAPIHandler
 
             '======================= Update Again
             If jointDispLoads.Count > 0 Then
-                Dim jsonString4 As String = cCommon.ConvertToJson(jointDispLoads).Replace("[", "").Replace("]", "")
-                My.Computer.FileSystem.WriteAllText(myFile, jsonString4, True)
+                Dim jsonString As String = cCommon.ConvertToJson(jointDispLoads).Replace("[", "").Replace("]", "")
+                My.Computer.FileSystem.WriteAllText(myFile, jsonString, True)
                 jointDispLoads.Clear()
             End If
             My.Computer.FileSystem.WriteAllText(myFile, "]", True)
@@ -1512,18 +1509,18 @@ Public Class SAPHandler : Implements IOAPIHandler
         ' Returns one cModeShape per mode of every modal case selected for output. The list is
         ' empty if the call fails.
         Dim NumberResults As Integer = -1
-        Dim LoadCase1() As String = Nothing
-        Dim StepType1() As String = Nothing
-        Dim StepNum1() As Double = Nothing
-        Dim Period1() As Double = Nothing
-        Dim Ux1() As Double = Nothing
-        Dim Uy1() As Double = Nothing
-        Dim Uz1() As Double = Nothing
+        Dim LoadCase() As String = Nothing
+        Dim StepType() As String = Nothing
+        Dim StepNum() As Double = Nothing
+        Dim Period() As Double = Nothing
+        Dim Frequency() As Double = Nothing
+        Dim CircFreq() As Double = Nothing
+        Dim EigenValue() As Double = Nothing
         Dim Result As New List(Of cModeShape)
 
-        If SapModel.Results.ModalPeriod(NumberResults, LoadCase1, StepType1, StepNum1, Period1, Ux1, Uy1, Uz1) = 0 Then
+        If SapModel.Results.ModalPeriod(NumberResults, LoadCase, StepType, StepNum, Period, Frequency, CircFreq, EigenValue) = 0 Then
             For i As Integer = 0 To NumberResults - 1
-                Dim myP As New cModeShape(LoadCase1(i), StepType1(i), StepNum1(i), Period1(i), Ux1(i), Uy1(i), Uz1(i))
+                Dim myP As New cModeShape(LoadCase(i), StepType(i), StepNum(i), Period(i), Frequency(i), CircFreq(i), EigenValue(i))
                 Result.Add(myP)
             Next i
         End If
@@ -1541,10 +1538,10 @@ Public Class SAPHandler : Implements IOAPIHandler
         Dim CaseStatus() As Integer = Nothing
 
         Dim LoadCaseType As eLoadCaseType = Nothing
-        Dim NumberSubCases As Integer = Nothing
+        Dim SubType As Integer = Nothing
         Dim LoadType As eLoadPatternType = Nothing
-        Dim ApprovedDesignType As Integer = Nothing
-        Dim InactiveCase As Integer = Nothing
+        Dim DesignTypeOption As Integer = Nothing
+        Dim Auto As Integer = Nothing
 
         ' Rebuilt on every call, so cases from an earlier model do not remain in the list.
         xAppViewer.UploadOptions.AvailableLoadCases = New List(Of cLoadCaseDetail)
@@ -1557,7 +1554,7 @@ Public Class SAPHandler : Implements IOAPIHandler
                     myLoadCase.RunStatus = True
 
                     '====================== Not a nonlinear static or mode shape
-                    If Not myLoadCase.Name.StartsWith("~") AndAlso SapModel.LoadCases.GetTypeOAPI_1(myLoadCase.Name, LoadCaseType, NumberSubCases, LoadType, ApprovedDesignType, InactiveCase) = 0 AndAlso (LoadCaseType = eLoadCaseType.LinearStatic Or LoadCaseType = eLoadCaseType.Buckling Or LoadCaseType = eLoadCaseType.Modal) Then
+                    If Not myLoadCase.Name.StartsWith("~") AndAlso SapModel.LoadCases.GetTypeOAPI_1(myLoadCase.Name, LoadCaseType, SubType, LoadType, DesignTypeOption, Auto) = 0 AndAlso (LoadCaseType = eLoadCaseType.LinearStatic Or LoadCaseType = eLoadCaseType.Buckling Or LoadCaseType = eLoadCaseType.Modal) Then
                         xAppViewer.UploadOptions.AvailableLoadCases.Add(myLoadCase)
                     End If
                 End If
@@ -1580,7 +1577,7 @@ Public Class SAPHandler : Implements IOAPIHandler
         End Try
     End Function
 
-    Private Sub ThreadToCloseETABS()
+    Private Sub ThreadToCloseSAP()
         Try
             ' In integrated mode the SAP2000 instance is left running. Only a standalone
             ' launch is closed, without saving.

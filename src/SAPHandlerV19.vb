@@ -156,8 +156,7 @@ Public Class SAPHandlerV19 : Implements IOAPIHandler
         Catch ex As RemotingException
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
             ' The caller gets the connection-failure message; the detail is in the log.
-            ex = New RemotingException(xMessages.FailedToConnectSAP2000)
-            Throw ex
+            Throw New RemotingException(xMessages.FailedToConnectSAP2000)
         Catch ex As Exception
             xAppViewer.HandleException(ex.Message, ex, eExceptionActions.AddToLog, eExceptionLevels.None, Nothing, False)
             tMsg.AddMessage(xMessages.ErrorWhileProcessing, eMessageType.CricalError)
